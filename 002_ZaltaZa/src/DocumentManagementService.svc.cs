@@ -1,0 +1,234 @@
+using DataAccessLayer;
+using CyreVan.DocumentManagement;
+using HighriseResponse;
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Net;
+using System.ServiceModel.Web;
+using System.Web;
+
+namespace ZaltaZa
+{
+    public class DocumentManagementService : IDocumentManagementService
+    {
+        public string getVersion()
+        {
+            string returnValue = string.Format("Highrise Serivces Version : {0}", "22.00.05");
+            return returnValue;
+        }
+
+        public DocumentResponse getDocuments(int EntityTypeId, int EntityId, int GUID)
+        {
+            DocumentResponse objDocumentResponse = new DocumentResponse();
+            try
+            {
+
+                DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
+                objDocumentResponse.lstDocuments = objDocRepo.GetDocumentDetails(EntityTypeId, EntityId, GUID);
+                objDocumentResponse.IsSuccess = true;
+                objDocumentResponse.ClientMessage = "Success";
+            }
+            catch (Exception ex)
+            {
+                objDocumentResponse.IsSuccess = false;
+                objDocumentResponse.ClientMessage = ex.Message;
+            }
+
+            return objDocumentResponse;
+        }
+        public FileExistResponse FileExist(string FileName, int EntityTypeId, int GUID)
+        {
+            FileExistResponse objFileExit = new FileExistResponse();
+
+            try
+            {
+                DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
+
+                List<Document> lstDocument = objDocRepo.GetDocumentPath(EntityTypeId, GUID);
+
+                string path = lstDocument[0].Default_Location + FileName.Trim();
+
+                if (!IsWithinFolder(lstDocument[0].Default_Location, path))
+                {
+                    throw new ArgumentException("Invalid file name.");
+                }
+
+                if (File.Exists(path))
+                {
+                    objFileExit.IsFileExist = true;
+                }
+                else
+                {
+                    objFileExit.IsFileExist = false;
+                }
+
+                objFileExit.IsSuccess = true;
+                objFileExit.ClientMessage = "Success";
+            }
+            catch (Exception ex)
+            {
+                objFileExit.IsSuccess = false;
+                objFileExit.ClientMessage = ex.Message;
+            }
+            return objFileExit; ;
+        }
+        public PreviewResponse GetFilePreview(string FileName, int EntityTypeId, int GUID)
+        {
+
+            PreviewResponse objPreview = new PreviewResponse();
+
+            try
+            {
+                DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
+                List<Document> lstDocument = objDocRepo.GetDocumentPath(EntityTypeId, GUID);
+
+                string path = lstDocument[0].Default_Location + FileName.Trim();
+
+                if (!IsWithinFolder(lstDocument[0].Default_Location, path) ||
+                    !IsWithinFolder(HttpContext.Current.Server.MapPath("~/Temp/"), HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim())))
+                {
+                    throw new ArgumentException("Invalid file name.");
+                }
+
+                if (File.Exists(path))
+                {
+                    if (File.Exists(HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim())))
+                    {
+                        File.Delete(HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim()));
+                    }
+
+                    string SourcePath = lstDocument[0].Default_Location + FileName.Trim();
+                    string DestinationPath = HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim());
+
+                    File.Copy(SourcePath, DestinationPath);
+
+                    if (File.Exists(DestinationPath))
+                    {
+                        objPreview.FilePreviewUrl = "Temp" + "/" + FileName.Trim();
+                        objPreview.IsSuccess = true;
+                        objPreview.ClientMessage = "Success";
+                    }
+                }
+                else
+                {
+                    objPreview.IsSuccess = false;
+                }
+
+            }
+            catch (Exception ex)
+            {
+                objPreview.IsSuccess = false;
+                objPreview.ClientMessage = ex.Message;
+            }
+            return objPreview;
+        }
+        public System.IO.Stream DownloadDocument(string FileName, int EntityTypeId, int GUID)
+        {
+            try
+            {
+
+                DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
+
+                List<Document> lstDocument = objDocRepo.GetDocumentPath(EntityTypeId, GUID);
+
+                string path = lstDocument[0].Default_Location + FileName.Trim();
+
+                if (!IsWithinFolder(lstDocument[0].Default_Location, path))
+                {
+                    throw new Exception("File Not Found");
+                }
+
+                string attachment = "attachment; filename=" + FileName.Trim();
+                WebOperationContext.Current.OutgoingResponse.Headers["Content-Disposition"] = attachment;
+                WebOperationContext.Current.OutgoingResponse.ContentType = "application/octet-stream";
+
+                if (File.Exists(path))
+                {
+                    return File.OpenRead(path);
+                }
+                else
+                {
+                    throw new Exception("File Not Found");
+                }
+            }
+            catch (Exception ex)
+            {
+                ExcepetionFaultContract ExFault = new ExcepetionFaultContract();
+                ExFault.StatusCode = "";
+                ExFault.ErrorMessage = ex.Message;
+
+                throw new WebFaultException<ExcepetionFaultContract>(ExFault, HttpStatusCode.NotFound);
+            }
+
+        }
+        public BaseResponse DeleteDocument(string FileName, int EntityTypeId, int SrNo, string UserName, int GUID)
+        {
+
+
+            BaseResponse baseResponse = new BaseResponse();
+
+            try
+            {
+                DataSet dsDocs = new DataSet();
+
+                string DocPath;
+
+                int intResult = 0;
+
+                DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
+
+                List<Document> lstDocument = objDocRepo.GetDocumentPath(EntityTypeId, GUID);
+
+                DocPath = lstDocument[0].Default_Location;
+
+                DocPath = DocPath.Trim() + FileName.Trim();
+
+                if (!IsWithinFolder(lstDocument[0].Default_Location, DocPath))
+                {
+                    throw new ArgumentException("Invalid file name.");
+                }
+
+                intResult = objDocRepo.RemoveDocument(SrNo, UserName, GUID);
+
+                baseResponse.IsSuccess = true;
+
+                if (intResult > 0)
+                {
+                    if (File.Exists(DocPath))
+                    {
+                        File.Delete(DocPath);
+                    }
+                    baseResponse.ClientMessage = intResult.ToString() + " File Deleted";
+                }
+                else
+                {
+                    baseResponse.ClientMessage = "File Not Found";
+                }
+
+
+            }
+            catch (Exception ex)
+            {
+                baseResponse.IsSuccess = false;
+                baseResponse.ClientMessage = ex.Message;
+            }
+
+
+
+
+            return baseResponse;
+        }
+
+        private static bool IsWithinFolder(string folder, string path)
+        {
+            string root = Path.GetFullPath(string.IsNullOrWhiteSpace(folder) ? "." : folder.Trim());
+            if (!root.EndsWith(Path.DirectorySeparatorChar.ToString()))
+            {
+                root += Path.DirectorySeparatorChar;
+            }
+            return Path.GetFullPath(path).StartsWith(root, StringComparison.OrdinalIgnoreCase);
+        }
+    }
+}

@@ -1,0 +1,85 @@
+using System;
+using System.Collections.Generic;
+using HighriseUtility;
+
+namespace DataAccessLayer
+{
+    /// <summary>
+    /// Supplier portal enquiry browsing and quotation lookup lists.
+    /// </summary>
+    public class EnquiryBrowseDL
+    {
+        //variable declaration
+        private SqlHelper objSqlHelper;
+        /// <summary>
+        /// Shared field, reassigned on each call; concurrent calls on one instance would overwrite
+        /// each other's results.
+        /// </summary>
+        private List<List<object>> lst;
+        public EnquiryBrowseDL()
+        {
+            //intialize the variables
+            objSqlHelper = new SqlHelper(PelnoZo.PurchaseConnectionString);
+        }
+        //function for return the list of EnquiryBrowse
+
+        public List<List<object>> getEnquiryBrowse(CyreVan.EnquiryBrowseFilter objFilter)
+        {
+            string sp = "SP_Web_GetEnquiryBrowse_SupPortal";
+            Dictionary<string, object> parameters = new Dictionary<string, object>();
+            parameters.Add("@SupPortal_SupId", objFilter.SupPortal_SupId);
+            // Convert.ToDateTime on a null value yields DateTime.MinValue, which SQL datetime
+            // cannot store.
+            parameters.Add("@From_Date", Convert.ToDateTime(objFilter.From_Date));
+            parameters.Add("@To_Date", Convert.ToDateTime(objFilter.To_Date));
+            parameters.Add("@GUID", objFilter.GUID);
+            parameters.Add("@PageIndex", objFilter.PageIndex);
+            parameters.Add("@PageSize", objFilter.PageSize);
+            lst = new List<List<object>>();
+            List<object> Object1 = new List<object>();
+            List<object> Object2 = new List<object>();
+            List<object> Object3 = new List<object>();
+
+            // Each list is seeded with one instance whose type tells the helper how to map that
+            // result set; order must match the result sets the procedure returns: headers,
+            // details, then count.
+            Object1.Add(new CyreVan.EnquiryBrowse());
+            Object2.Add(new CyreVan.EnquiryBrowseDetail());
+            Object3.Add(new CyreVan.EnquiryBrowseCount());
+
+            lst.Add(Object1);
+            lst.Add(Object2);
+            lst.Add(Object3);
+
+            objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
+
+            return lst;
+        }
+        public List<List<object>> getQuotationMasters(int GUID)
+        {
+            string sp = "SP_Web_GetQuotationMasters";
+            Dictionary<string, object> parameters = new Dictionary<string, object>();
+            parameters.Add("@GUID", GUID);
+            lst = new List<List<object>>();
+            List<object> Object1 = new List<object>();
+            List<object> Object2 = new List<object>();
+            List<object> Object3 = new List<object>();
+            List<object> Object4 = new List<object>();
+
+            // Four result sets are expected in this order: brands, units, tax schemes, currencies.
+            Object1.Add(new CyreVan.BrandMaster());
+            Object2.Add(new CyreVan.UnitMaster());
+            Object3.Add(new CyreVan.TaxScheme());
+            Object4.Add(new CyreVan.CurrencyMaster());
+            
+
+            lst.Add(Object1);
+            lst.Add(Object2);
+            lst.Add(Object3);
+            lst.Add(Object4);
+           
+            objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
+            return lst;
+        }
+    }
+}
