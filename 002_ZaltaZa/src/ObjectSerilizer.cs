@@ -1,4 +1,3 @@
-using DataAccessLayer.DataBaseConnection;
 using CyreVan;
 using System;
 using System.Collections.Generic;

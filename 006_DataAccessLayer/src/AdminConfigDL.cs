@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
-using HighriseUtility;
 using System.Data.SqlClient;
 using HighriseResponse;
 using CyreVan;

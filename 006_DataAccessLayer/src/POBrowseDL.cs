@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using CyreVan.POBrowse;
-using HighriseUtility;
 
 namespace DataAccessLayer
 {

@@ -57,6 +57,22 @@ namespace DataAccessLayer
                 return ConfigurationManager.ConnectionStrings["AdminToolConnectionString"].ConnectionString;
             }
         }
+        public static string AccountConnectionString
+        {
+            get
+            {
+                return ConfigurationManager.ConnectionStrings["AccountConnectionString"].ConnectionString;
+            }
+        }
+
+        public static string HighriseCustomConnectionString
+        {
+            get
+            {
+                return ConfigurationManager.ConnectionStrings["HighriseCustomConnectionString"].ConnectionString;
+            }
+        }
+
         public static string PurchaseConnectionString
         {
             get

@@ -238,7 +238,7 @@ namespace DataAccessLayer
         /// <param name="strSqlSPName"></param>
         /// <param name="params"></param>
         /// <returns></returns>
-        public DataSet GetMultipleResultSets(string strSqlSPName, Dictionary<string, object> @params)
+        public DataSet GetMultipleResultSets(string strSqlSPName, Dictionary<string, object> @params = null, List<string> outParams = null)
         {
             SqlCommand cmd = null;
             SqlDataAdapter adapter = null;
@@ -256,10 +256,24 @@ namespace DataAccessLayer
                 {
                     foreach (string pname in @params.Keys)
                         cmd.Parameters.AddWithValue(pname, @params[pname]);
+
+                    if (outParams != null)
+                    {
+                        foreach (SqlParameter pname in cmd.Parameters)
+                        {
+                            if (outParams.Contains(pname.ParameterName))
+                                pname.Direction = ParameterDirection.InputOutput;
+                        }
+                    }
                 }
                 dt = new DataSet();
                 adapter = new SqlDataAdapter(cmd);
                 adapter.Fill(dt);
+                if (outParams != null)
+                {
+                    foreach (string pname in outParams)
+                        @params[pname] = cmd.Parameters[pname].Value;
+                }
                 // Returns null when the procedure yields no tables, so callers must check for it.
                 if (dt != null && dt.Tables.Count > 0)
                     return dt;
@@ -276,6 +290,56 @@ namespace DataAccessLayer
                 conn.Close();
             }
 
+        }
+
+        /// <summary>
+        /// Returns the first column of the first row of the procedure's first result set, or null
+        /// when it has no rows.
+        /// </summary>
+        public object GetSingleResult(string strSPName, Dictionary<string, object> @params)
+        {
+            try
+            {
+                if (conn.State == ConnectionState.Closed)
+                    conn.Open();
+                SqlCommand cmd = conn.CreateCommand();
+                cmd.CommandType = CommandType.StoredProcedure;
+                cmd.CommandText = strSPName;
+                cmd.CommandTimeout = 120;
+                if (@params != null)
+                {
+                    foreach (string pname in @params.Keys)
+                        cmd.Parameters.AddWithValue(pname, @params[pname]);
+                }
+                return cmd.ExecuteScalar();
+            }
+            finally
+            {
+                conn.Close();
+            }
+        }
+
+        /// <summary>
+        /// Runs SQL text and returns its first result set as a table.
+        /// </summary>
+        public DataTable GetQueryResults(string strSql)
+        {
+            try
+            {
+                if (conn.State == ConnectionState.Closed)
+                    conn.Open();
+                SqlCommand cmd = conn.CreateCommand();
+                cmd.CommandType = CommandType.Text;
+                cmd.CommandText = strSql;
+                cmd.CommandTimeout = 120;
+                DataTable dt = new DataTable();
+                new SqlDataAdapter(cmd).Fill(dt);
+                return dt;
+            }
+            finally
+            {
+                conn.Close();
+            }
         }
 
         /// <summary>
@@ -341,7 +405,7 @@ namespace DataAccessLayer
         /// <param name="strSPName"></param>
         /// <param name="params"></param>
         /// <returns></returns>
-        public int ExecuteStoredProcedure(string strSPName, ref Dictionary<string, object> @params, List<string> outParams)
+        public int ExecuteStoredProcedure(string strSPName, ref Dictionary<string, object> @params, List<string> outParams = null)
         {
             int intReturn;
             try

@@ -1,4 +1,3 @@
-using CyreVan.BaseEntity;
 using System;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
