@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="AdminConfigService.asmx.cs" Class="ZaltaZa.AdminConfigService" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="DocumentManagementService1.asmx.cs" Class="ZaltaZa.DocumentManagementService1" %>

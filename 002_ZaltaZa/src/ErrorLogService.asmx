@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="ErrorLogService.asmx.cs" Class="ZaltaZa.ErrorLogService" %>
