@@ -155,7 +155,16 @@ Public Class DocumentManagementRepository
         paramValues.Add("@AppVer", DocParam(3))
         Return objSqlHelper.ExecuteStoredProcedure(strStoredProcedure, paramValues, Nothing)
     End Function
+    ''' <summary>
+    ''' Records the sign-out of a user log through the SP_UserLogs_Logout stored procedure
+    ''' </summary>
     Public Function UserLogsLogout(ByVal DocParam As List(Of String)) As Integer
-        Return 0
+        Dim strStoredProcedure As String = "SP_UserLogs_Logout"
+        Dim paramValues As New Dictionary(Of String, Object)
+        ' DocParam needs three items, the first three of UserLogsInsert's.
+        paramValues.Add("@User_Name", DocParam(0))
+        paramValues.Add("@Comp_Name", DocParam(1))
+        paramValues.Add("@Module_Name", DocParam(2))
+        Return objSqlHelper.ExecuteStoredProcedure(strStoredProcedure, paramValues, Nothing)
     End Function
 End Class
