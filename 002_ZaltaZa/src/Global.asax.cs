@@ -10,7 +10,9 @@ namespace ZaltaZa
 
         protected void Application_Start(object sender, EventArgs e)
         {
-
+            // Settings are read here, where Web.config is at hand; on Mono a first read from a WCF
+            // operation's thread misses it and keeps the defaults.
+            string licenceServiceUrl = Properties.Settings.Default.ZaltaZa_getfaith_GetFaith;
         }
 
         protected void Session_Start(object sender, EventArgs e)

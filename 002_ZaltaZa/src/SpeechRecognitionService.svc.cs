@@ -16,7 +16,7 @@ namespace ZaltaZa
 {
     public static class SMSConstants
     {
-        public static string URL = @"http://sms-gateway.example/SendSMS.aspx?UserName=YOUR_USERNAME&Password=YOUR_PASSWORD&FromNo=0000000000&ToNo=#to&Message=#message&UmsgID=0&&ISDND=1";
+        public static string URL = System.Configuration.ConfigurationManager.AppSettings["SMSURL"] ?? @"http://sms-gateway.example/SendSMS.aspx?UserName=YOUR_USERNAME&Password=YOUR_PASSWORD&FromNo=0000000000&ToNo=#to&Message=#message&UmsgID=0&&ISDND=1";
     }
 
     public class SpeechRecognitionService : ISpeechRecognitionService

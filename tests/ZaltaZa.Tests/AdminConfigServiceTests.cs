@@ -35,6 +35,7 @@ namespace ZaltaZa.Tests
         [Fact]
         public void A_sign_in_opens_a_log_that_the_sign_out_closes()
         {
+            TestHost.Sql("DELETE FROM LoginLog WHERE UserID = 'u-81';");
             string form = "UserId=u-81&GUID=7&IpAddress=127.0.0.1&MachineName=pc&Browser=curl&OperatingSystem=linux&Remarks=&ModuleId=1";
             string id = System.Text.RegularExpressions.Regex.Match(TestHost.PostForm("AdminConfigService.asmx/UpdateLoginStatus", form + "&LoginStatus=true&LogID=0"), @">(\d+)<").Groups[1].Value;
             Assert.Equal(id, TestHost.Sql("SELECT LogID FROM LoginLog WHERE UserID = 'u-81' AND LoggedIn = 1"));
