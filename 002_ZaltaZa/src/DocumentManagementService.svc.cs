@@ -87,20 +87,20 @@ namespace ZaltaZa
                 string path = lstDocument[0].Default_Location + FileName.Trim();
 
                 if (!IsWithinFolder(lstDocument[0].Default_Location, path) ||
-                    !IsWithinFolder(HttpContext.Current.Server.MapPath("~/Temp/"), HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim())))
+                    !IsWithinFolder(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/"), Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim())))
                 {
                     throw new ArgumentException("Invalid file name.");
                 }
 
                 if (File.Exists(path))
                 {
-                    if (File.Exists(HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim())))
+                    if (File.Exists(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim())))
                     {
-                        File.Delete(HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim()));
+                        File.Delete(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim()));
                     }
 
                     string SourcePath = lstDocument[0].Default_Location + FileName.Trim();
-                    string DestinationPath = HttpContext.Current.Server.MapPath("~/Temp/" + FileName.Trim());
+                    string DestinationPath = Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim());
 
                     File.Copy(SourcePath, DestinationPath);
 
@@ -159,7 +159,15 @@ namespace ZaltaZa
                 ExFault.StatusCode = "";
                 ExFault.ErrorMessage = ex.Message;
 
-                throw new WebFaultException<ExcepetionFaultContract>(ExFault, HttpStatusCode.NotFound);
+                // Answered as WebFaultException<ExcepetionFaultContract> would be (Mono lacks that type):
+                // 404 with the fault as JSON.
+                WebOperationContext.Current.OutgoingResponse.StatusCode = HttpStatusCode.NotFound;
+                WebOperationContext.Current.OutgoingResponse.Headers.Remove("Content-Disposition");
+                WebOperationContext.Current.OutgoingResponse.ContentType = "application/json; charset=utf-8";
+                var fault = new MemoryStream();
+                new System.Runtime.Serialization.Json.DataContractJsonSerializer(typeof(ExcepetionFaultContract)).WriteObject(fault, ExFault);
+                fault.Position = 0;
+                return fault;
             }
 
         }
