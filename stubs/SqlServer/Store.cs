@@ -83,7 +83,7 @@ namespace SqlServerStandIn
                         }
                         else
                         {
-                            vars[p.Name.TrimStart('@')] = p.Value;
+                            vars[p.Name.TrimStart('@').Trim()] = p.Value;
                         }
                     }
                     Run(sql, vars, w);
