@@ -183,7 +183,12 @@ namespace ZaltaZa
             {
                 using (var ms = new MemoryStream(Encoding.Unicode.GetBytes(objQuotation)))
                 {
-                    
+                    var serializer = new DataContractJsonSerializer(typeof(QuotationMaster));
+                    QuotationMaster _Quotation = (QuotationMaster)serializer.ReadObject(ms);
+                    EnquiryBrowseDL objEnquiryBrowseDL = new EnquiryBrowseDL();
+                    objResponse.Data = objEnquiryBrowseDL.SaveQuotation(_Quotation).ToString();
+                    objResponse.IsSuccess = true;
+                    objResponse.ClientMessage = "Success";
                 }
             }
             catch (Exception ex)

@@ -80,5 +80,26 @@ namespace DataAccessLayer
             objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
             return lst;
         }
+
+        /// <summary>
+        /// Saves a quotation with its lines (sent as a table) and returns its id, new or given.
+        /// </summary>
+        public int SaveQuotation(CyreVan.QuotationMaster objQuotation)
+        {
+            string sp = "SP_Web_SaveQuotation";
+            Dictionary<string, object> parameters = new Dictionary<string, object>();
+            parameters.Add("@Quote_Id", objQuotation.Quote_Id);
+            parameters.Add("@Supplier_Id", objQuotation.Supplier_Id);
+            parameters.Add("@Quote_No", objQuotation.Quote_No);
+            parameters.Add("@Quote_Date", Convert.ToDateTime(objQuotation.Quote_Date));
+            parameters.Add("@Valid_Till", Convert.ToDateTime(objQuotation.Valid_Till));
+            parameters.Add("@Enquiry_id", objQuotation.Enquiry_id);
+            parameters.Add("@Loading", objQuotation.Loading);
+            parameters.Add("@Transportation", objQuotation.Transportation);
+            parameters.Add("@Warranty", objQuotation.Warranty);
+            parameters.Add("@QuotationDetails", new ListToDataTable().ToDataTable(objQuotation.lstQuotationMasterDetails));
+            objSqlHelper.ExecuteStoredProcedure(sp, ref parameters, new List<string> { "@Quote_Id" });
+            return Convert.ToInt32(parameters["@Quote_Id"]);
+        }
     }
 }

@@ -6,7 +6,8 @@ CREATE TABLE IF NOT EXISTS CompanyBudgetConfig (Company_No INT PRIMARY KEY, Use_
 CREATE TABLE IF NOT EXISTS BudgetConsumeRecovery (Id INTEGER PRIMARY KEY, WB_Id INT, TaskNo INT, Amount DECIMAL(18,2), Ref_Type INT, Ref_Id INT, Remark NVARCHAR(500), UserName NVARCHAR(100), CompName NVARCHAR(100), Entry_Date DATETIME, Confirmed BIT DEFAULT 0);
 CREATE TABLE IF NOT EXISTS Requisition (REQ_Id INT PRIMARY KEY, ProjNo INT, WB_Id INT, Material_Id INT, Qty DECIMAL(18,3));
 CREATE TABLE IF NOT EXISTS MaterialBudget (WB_Id INT, Material_Id INT, Budget_Qty DECIMAL(18,3), Consumed_Qty DECIMAL(18,3), PRIMARY KEY (WB_Id, Material_Id));
-CREATE TABLE IF NOT EXISTS PurchaseBill (Pur_BillNo INT PRIMARY KEY, ProjNo INT, WB_Id INT, Extra_Amount DECIMAL(18,2));
+CREATE TABLE IF NOT EXISTS PurchaseBill (Pur_BillNo INT PRIMARY KEY, ProjNo INT, WB_Id INT, Extra_Amount DECIMAL(18,2), Bill_No NVARCHAR(50), Supplier_Id INT,
+    Bill_Date DATETIME, Bill_Type INT, P_Bill_Amt DECIMAL(18,2), BillTax DECIMAL(18,2), P_DrCr DECIMAL(18,2), Others DECIMAL(18,2), Is_Approved INT, Summary_Id INT);
 CREATE TABLE IF NOT EXISTS RABill (RA_BillNo INT PRIMARY KEY, ProjNo INT, WB_Id INT, Extra_Amount DECIMAL(18,2));
 
 -- PROCEDURE SP_Web_GetBudgetHeader

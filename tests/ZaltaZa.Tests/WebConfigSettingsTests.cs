@@ -1,14 +1,14 @@
 using System;
 using System.IO;
 using System.Net;
-using System.Threading;
 using Xunit;
 
 namespace ZaltaZa.Tests
 {
     /// <summary>
     /// App settings read on each request: CORS headers (Global.Application_BeginRequest) and the
-    /// tracking log (Logger). Each test edits Web.config, which restarts the program, and puts it back.
+    /// tracking log (Logger). The test edits Web.config and starts the program again (on Mono a
+    /// reload of a changed Web.config can crash the host), then puts it back the same way.
     /// </summary>
     public class WebConfigSettingsTests
     {
@@ -22,20 +22,20 @@ namespace ZaltaZa.Tests
                 File.WriteAllText(WebConfig, original
                     .Replace("<add key=\"AccessControlAllowOriginUrl\" value=\"\" />", "<add key=\"AccessControlAllowOriginUrl\" value=\"" + cors + "\" />")
                     .Replace("<add key=\"IsTrackActive\" value=\"false\" />", "<add key=\"IsTrackActive\" value=\"" + track + "\" />"));
-                WaitForOrigin(cors);
+                Restart();
                 check();
             }
             finally
             {
                 File.WriteAllText(WebConfig, original);
-                WaitForOrigin(null);
+                Restart();
             }
         }
 
-        /// <summary>Waits until the restarted program answers with the new origin setting.</summary>
-        static void WaitForOrigin(string origin)
+        static void Restart()
         {
-            for (int i = 0; i < 120 && Call("GET").Headers["Access-Control-Allow-Origin"] != origin; i++) Thread.Sleep(500);
+            using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("bash", "\"" + Path.Combine(TestHost.Root, "scripts", "start.sh") + "\"") { UseShellExecute = false }))
+                p.WaitForExit();
         }
 
         static HttpWebResponse Call(string method)

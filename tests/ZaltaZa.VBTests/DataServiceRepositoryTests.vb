@@ -12,7 +12,7 @@ Public Class DataServiceRepositoryTests
     <Fact>
     Public Sub Purchase_orders_leave_out_expired_ones_and_keep_only_approved_ones_on_request()
         TestHost.Sql("DELETE FROM PurchaseOrder;" &
-            "INSERT INTO PurchaseOrder VALUES (1, 'PO-1', 10, 3, '2026-01-01', '2099-01-01', 1), (2, 'PO-2', 10, 3, '2026-01-01', '2020-01-01', 1)," &
+            "INSERT INTO PurchaseOrder (PO_Id, PoNo, ProjNo, SuppNo, PO_Date, ValidTill, Status) VALUES (1, 'PO-1', 10, 3, '2026-01-01', '2099-01-01', 1), (2, 'PO-2', 10, 3, '2026-01-01', '2020-01-01', 1)," &
             " (3, 'PO-3', 10, 3, '2026-01-01', '2099-01-01', 0), (4, 'PO-4', 10, 4, '2026-01-01', '2099-01-01', 1);")
         Assert.Equal({"PO-1", "PO-3"}, Orders(False, 0))
         Assert.Equal({"PO-1", "PO-2", "PO-3"}, Orders(True, 0))
