@@ -20,12 +20,13 @@
 --   Server error (SqlException on the client) when it yields a row, and the procedure stops, e.g.
 --       SELECT 'Budget exceeded' AS RAISERROR WHERE @Amount > @Balance;
 -- * INSERT, UPDATE and DELETE report their row counts (what ExecuteNonQuery returns).
--- * A table-valued parameter @Name is the temporary table Name for the call; its columns take the
+-- * A table-valued parameter @Name is the temporary table Name for the call (it hides a table of
+--   that name, so none is named so); its columns take the
 --   names of a line "-- TABLE @Name (ColumnA, ColumnB, ...)" in the procedure, in order.
 
 -- This file: the admin tool (AdminTool, H2KAdmin): modules, subscriptions, users and sign-ins,
 -- licence activation, error log, document records.
-CREATE TABLE IF NOT EXISTS Module (ModuleId INT PRIMARY KEY, ModuleName NVARCHAR(100), VirtualDirectory NVARCHAR(200), Version NVARCHAR(20), IsActive BIT DEFAULT 1);
+CREATE TABLE IF NOT EXISTS Module (Module_Id INT PRIMARY KEY, Module_Name NVARCHAR(100), Virtual_Directory NVARCHAR(200), Version NVARCHAR(20), Serial_No INT, IsActive BIT DEFAULT 1);
 CREATE TABLE IF NOT EXISTS ModuleSubscription (GUID INT, ModuleId INT, SubscriptionDate DATETIME, ValidTill DATETIME, IsActive BIT DEFAULT 1, PRIMARY KEY (GUID, ModuleId));
 CREATE TABLE IF NOT EXISTS RoleModule (RoleId INT, ModuleId INT, PRIMARY KEY (RoleId, ModuleId));
 CREATE TABLE IF NOT EXISTS UserGroup (GUID INT PRIMARY KEY, Group_Code NVARCHAR(50), Group_Name NVARCHAR(200), LicenseKey NVARCHAR(100), InstallationId NVARCHAR(100));
@@ -39,27 +40,27 @@ CREATE TABLE IF NOT EXISTS Document_Log (Sr_No INTEGER PRIMARY KEY, Entity_Type 
 CREATE TABLE IF NOT EXISTS UserLogs (Log_Id INTEGER PRIMARY KEY, User_Name NVARCHAR(100), Comp_Name NVARCHAR(100), Module_Name NVARCHAR(100), AppVer NVARCHAR(50), Login_Time DATETIME, Logout_Time DATETIME);
 
 -- PROCEDURE SP_Web_GetAllModuleList
-SELECT ModuleId, ModuleName, VirtualDirectory, Version FROM Module WHERE IsActive = 1 ORDER BY ModuleId;
+SELECT Module_Id, Module_Name, Virtual_Directory, Version FROM Module WHERE IsActive = 1 ORDER BY Module_Id;
 
 -- PROCEDURE sp_Web_GetModulevirtualDirectoryName
-SELECT VirtualDirectory FROM Module WHERE ModuleId = @ModuleId;
+SELECT Virtual_Directory FROM Module WHERE Module_Id = @ModuleId;
 
 -- PROCEDURE SP_Web_GetSubscribedModules
-SELECT m.ModuleId, m.ModuleName, m.VirtualDirectory, m.Version, s.ValidTill
-FROM ModuleSubscription s JOIN Module m ON m.ModuleId = s.ModuleId
-JOIN RoleModule r ON r.ModuleId = m.ModuleId AND r.RoleId = CAST(@RoleId AS INT)
-WHERE s.GUID = @GUID AND s.IsActive = 1 AND m.IsActive = 1 ORDER BY m.ModuleId;
+SELECT m.Module_Id, m.Module_Name, m.Virtual_Directory, s.GUID, m.Version, s.ValidTill
+FROM ModuleSubscription s JOIN Module m ON m.Module_Id = s.ModuleId
+JOIN RoleModule r ON r.ModuleId = m.Module_Id AND r.RoleId = CAST(@RoleId AS INT)
+WHERE s.GUID = @GUID AND s.IsActive = 1 AND m.IsActive = 1 ORDER BY m.Module_Id;
 
 -- PROCEDURE SP_Web_GetSubscribedModulesByUserId
-SELECT m.ModuleId, m.ModuleName, m.VirtualDirectory, m.Version, s.ValidTill
+SELECT m.Module_Id, m.Module_Name, m.Virtual_Directory, s.GUID, m.Version, s.ValidTill
 FROM Users u JOIN ModuleSubscription s ON s.GUID = u.GUID AND s.IsActive = 1
 JOIN RoleModule r ON r.RoleId = u.RoleId AND r.ModuleId = s.ModuleId
-JOIN Module m ON m.ModuleId = s.ModuleId AND m.IsActive = 1
-WHERE u.UserId = CAST(@UserId AS INT) ORDER BY m.ModuleId;
+JOIN Module m ON m.Module_Id = s.ModuleId AND m.IsActive = 1
+WHERE u.UserId = CAST(@UserId AS INT) ORDER BY m.Module_Id;
 
 -- PROCEDURE SP_Web_GetModuleSubscriptionByGUID
-SELECT s.GUID, s.ModuleId, m.ModuleName, s.SubscriptionDate, s.ValidTill, s.IsActive
-FROM ModuleSubscription s JOIN Module m ON m.ModuleId = s.ModuleId
+SELECT s.GUID, s.ModuleId AS Module_Id, m.Module_Name, s.SubscriptionDate, s.ValidTill, s.IsActive
+FROM ModuleSubscription s JOIN Module m ON m.Module_Id = s.ModuleId
 WHERE s.GUID = @GUID AND s.ModuleId = CAST(@ModuleID AS INT);
 
 -- PROCEDURE SP_Web_UpdateLogin

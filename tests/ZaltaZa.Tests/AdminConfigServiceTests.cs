@@ -7,9 +7,9 @@ namespace ZaltaZa.Tests
         [Fact]
         public void GetModuleList_answers_the_active_modules_of_the_store()
         {
-            TestHost.Sql("DELETE FROM Module; INSERT INTO Module (ModuleId, ModuleName, VirtualDirectory, IsActive) VALUES (41, 'Stores', 'stores', 1), (42, 'Retired', 'old', 0);");
+            TestHost.Sql("DELETE FROM Module; INSERT INTO Module (Module_Id, Module_Name, Virtual_Directory, IsActive) VALUES (41, 'Stores', 'stores', 1), (42, 'Retired', 'old', 0);");
             string xml = TestHost.PostForm("AdminConfigService.asmx/GetModuleList", "");
-            Assert.Contains("<ModuleName>Stores</ModuleName>", xml);
+            Assert.Contains("<Module_Name>Stores</Module_Name>", xml);
             Assert.DoesNotContain("Retired", xml);
         }
 
@@ -17,18 +17,18 @@ namespace ZaltaZa.Tests
         public void Subscribed_modules_follow_the_role_and_the_subscription()
         {
             TestHost.Sql("DELETE FROM Module; DELETE FROM ModuleSubscription; DELETE FROM RoleModule; DELETE FROM Users;"
-                + "INSERT INTO Module (ModuleId, ModuleName, VirtualDirectory, IsActive) VALUES (1, 'Purchase', 'pur', 1), (2, 'Payroll', 'pay', 1), (3, 'Stores', 'st', 1);"
+                + "INSERT INTO Module (Module_Id, Module_Name, Virtual_Directory, IsActive) VALUES (1, 'Purchase', 'pur', 1), (2, 'Payroll', 'pay', 1), (3, 'Stores', 'st', 1);"
                 + "INSERT INTO ModuleSubscription (GUID, ModuleId, IsActive) VALUES (7, 1, 1), (7, 2, 1);"
                 + "INSERT INTO RoleModule VALUES (5, 1), (5, 3);"
                 + "INSERT INTO Users (UserId, UserName, RoleId, GUID) VALUES (70, 'asha', 5, 7);");
             string xml = TestHost.PostForm("AdminConfigService.asmx/GetSubscribedModules", "GUID=7&RoleId=5");
-            Assert.Contains("<ModuleName>Purchase</ModuleName>", xml);
+            Assert.Contains("<Module_Name>Purchase</Module_Name>", xml);
             Assert.DoesNotContain("Payroll", xml);
             Assert.DoesNotContain("Stores", xml);
             string byUser = TestHost.PostForm("AdminConfigService.asmx/GetSubscribedModulesByUserId", "UserId=70");
-            Assert.Contains("<ModuleName>Purchase</ModuleName>", byUser);
+            Assert.Contains("<Module_Name>Purchase</Module_Name>", byUser);
             Assert.DoesNotContain("Payroll", byUser);
-            Assert.Contains("<ModuleName>Payroll</ModuleName>", TestHost.PostForm("AdminConfigService.asmx/GetModuleSubscriptionByGUID", "GUID=7&ModuleID=2"));
+            Assert.Contains("<Module_Name>Payroll</Module_Name>", TestHost.PostForm("AdminConfigService.asmx/GetModuleSubscriptionByGUID", "GUID=7&ModuleID=2"));
             Assert.Contains(">pay</string>", TestHost.PostForm("AdminConfigService.asmx/GetModuleVirtualDirectory", "ModuleId=2"));
         }
 
