@@ -227,6 +227,7 @@ namespace SqlServerStandIn
                 case bool b: raw.sqlite3_bind_int64(stmt, i, b ? 1 : 0); break;
                 case int n: raw.sqlite3_bind_int64(stmt, i, n); break;
                 case long n: raw.sqlite3_bind_int64(stmt, i, n); break;
+                case decimal m when m == decimal.Truncate(m) && Math.Abs(m) < long.MaxValue: raw.sqlite3_bind_int64(stmt, i, (long)m); break;
                 case decimal m: raw.sqlite3_bind_double(stmt, i, (double)m); break;
                 case double d: raw.sqlite3_bind_double(stmt, i, d); break;
                 case DateTime t: raw.sqlite3_bind_text(stmt, i, t.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture)); break;
