@@ -30,6 +30,8 @@ namespace SqlServerStandIn
             connection = new SqliteConnection("Data Source=" + file);
             connection.Open();
             db = connection.Handle;
+            // Waits for a lock that another process (e.g. the sqlite3 command line) holds.
+            raw.sqlite3_busy_timeout(db, 10000);
             foreach (string path in Directory.GetFiles(procFolder, "*.sql").OrderBy(p => p, StringComparer.Ordinal))
             {
                 string text = File.ReadAllText(path);

@@ -3,6 +3,8 @@ Imports ZaltaZa.DocumentManagementDL
 Imports ZaltaZa.ErrorHandler
 Imports ZaltaZa.Tests
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The VB repositories of the admin tool, called as the program calls them, against the SQL Server
 ''' stand-in that scripts/start.sh runs.
