@@ -85,22 +85,24 @@ namespace ZaltaZa
                 List<Document> lstDocument = objDocRepo.GetDocumentPath(EntityTypeId, GUID);
 
                 string path = lstDocument[0].Default_Location + FileName.Trim();
+                // ~/Temp/ of the application root; a WCF operation has no HttpContext on Mono.
+                string tempFolder = Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/");
 
                 if (!IsWithinFolder(lstDocument[0].Default_Location, path) ||
-                    !IsWithinFolder(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/"), Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim())))
+                    !IsWithinFolder(tempFolder, tempFolder + FileName.Trim()))
                 {
                     throw new ArgumentException("Invalid file name.");
                 }
 
                 if (File.Exists(path))
                 {
-                    if (File.Exists(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim())))
+                    if (File.Exists(tempFolder + FileName.Trim()))
                     {
-                        File.Delete(Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim()));
+                        File.Delete(tempFolder + FileName.Trim());
                     }
 
                     string SourcePath = lstDocument[0].Default_Location + FileName.Trim();
-                    string DestinationPath = Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath, "Temp/" + FileName.Trim());
+                    string DestinationPath = tempFolder + FileName.Trim();
 
                     File.Copy(SourcePath, DestinationPath);
 
