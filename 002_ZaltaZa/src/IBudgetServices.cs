@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.ServiceModel;
 using System.ServiceModel.Web;
-using CyreVan;
 using CyreVan.BudgetManagement;
 using HighriseResponse;
 

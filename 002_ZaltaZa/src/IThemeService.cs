@@ -1,8 +1,5 @@
-using System.Collections.Generic;
 using System.ServiceModel;
 using System.ServiceModel.Web;
-using CyreVan;
-using CyreVan.BudgetManagement;
 using HighriseResponse;
 
 namespace ZaltaZa
