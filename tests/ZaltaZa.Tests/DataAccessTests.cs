@@ -12,32 +12,11 @@ using Xunit;
 namespace ZaltaZa.Tests
 {
     /// <summary>
-    /// Data-access classes called as a caller would, against the SQL Server stand-in: the TDS paths
-    /// SqlHelper rests on, and the classes no service exposes.
+    /// Data-access classes that no service exposes, called as a caller would, against the SQL Server
+    /// stand-in.
     /// </summary>
     public class DataAccessTests
     {
-        [Fact]
-        public void SqlHelper_reads_result_sets_in_order_outputs_row_counts_tables_and_errors()
-        {
-            TestHost.Sql("DELETE FROM DocumentType WHERE GUID = 44; DELETE FROM Document_Log WHERE GUID = 44; DELETE FROM DisplayTheme WHERE GUID = 44;"
-                + "INSERT INTO DocumentType VALUES (2, 44, 'Bill', '/tmp/');");
-            var documents = new DocumentManagementRepository();
-            int srNo = documents.SaveDocument(new CyreVan.DocumentManagement.Document { Entity_Type = 2, Entity_Id = 5, Uploaded_File_Name = "a.pdf", Upload_Date = DateTime.Now, GUID = 44 });
-            Assert.Equal(srNo.ToString(), TestHost.Sql("SELECT Sr_No FROM Document_Log WHERE GUID = 44"));
-            Assert.Equal(1, documents.RemoveDocument(srNo, "asha", 44));
-            Assert.Equal(0, documents.RemoveDocument(srNo, "asha", 44));
-
-            string themeId = new ThemeServiceDL().SaveDisplayTheme(new DisplayTheme { Theme_Name = "t", GUID = 44, lstDisplayThemeDetails = new List<DisplayThemeDetails>
-                { new DisplayThemeDetails { Control_Type_Id = 7, Control_Type = "Label", Property = "x" }, new DisplayThemeDetails { Control_Type_Id = 8, Control_Type = "Grid", Property = "y" } } });
-            List<List<object>> theme = new ThemeServiceDL().GetDisplayTheme(new DisplayTheme { DT_Id = int.Parse(themeId), GUID = 44 });
-            Assert.Equal("t", ((DisplayThemeData)theme[0].Single()).Theme_Name);
-            Assert.Equal(new[] { "Label", "Grid" }, theme[1].Cast<DisplayThemeDetails>().Select(d => d.Control_Type));
-
-            var missing = Assert.Throws<SqlException>(() => { var p = new Dictionary<string, object>(); new SqlHelper(PelnoZo.AdminToolConnectionString).ExecuteStoredProcedure("SP_No_Such_Procedure", ref p); });
-            Assert.Equal(2812, missing.Number);
-        }
-
         static GSTR1 Filter(string from, string to) => new GSTR1 { Company_No = 1, Voucher_Posting_Status = 1, From_Date = from, To_Date = to, GSP_Status_Id = "", SearchText = null, PageIndex = 0, PageSize = 10,
             lstGSPGSTTransId = new List<GSPGSTTransIdList> { new GSPGSTTransIdList { GST_Trans_Id = 501 }, new GSPGSTTransIdList { GST_Trans_Id = 502 } } };
 

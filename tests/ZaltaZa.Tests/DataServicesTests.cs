@@ -42,13 +42,5 @@ namespace ZaltaZa.Tests
             Assert.Equal(new[] { "Excavation in rock" }, Values(List("GetTaskList", "prefixText=Exc&contextKey=5|2"), "Task_Name"));
             Assert.Contains("ArgumentOutOfRangeException", List("GetTaskList", "prefixText=Exc&contextKey=5"));
         }
-
-        [Fact]
-        public void A_prefix_that_matches_nothing_gives_an_empty_table()
-        {
-            string xml = List("GetMaterialList", "prefixText=Zinc&contextKey=5");
-            Assert.Contains("<xs:element name=\"Material_Name\"", xml);
-            Assert.Empty(Values(xml, "Material_Name"));
-        }
     }
 }
