@@ -45,6 +45,35 @@ namespace SqlServerStandIn
                     procedures[headers[i].Groups[1].Value] = text.Substring(start, end - start);
                 }
             }
+            RoundDecimalColumns();
+        }
+
+        /// <summary>
+        /// A DECIMAL(p,s) column keeps its values exact to s places, as in SQL Server: every table
+        /// with such columns gets triggers that round a real stored there to its scale.
+        /// </summary>
+        void RoundDecimalColumns()
+        {
+            var columns = new List<(string Table, string Column, int Scale)>();
+            using (SqliteCommand cmd = connection.CreateCommand())
+            {
+                cmd.CommandText = "SELECT m.name, c.name, c.type FROM sqlite_master m JOIN pragma_table_info(m.name) c WHERE m.type = 'table'";
+                using (SqliteDataReader r = cmd.ExecuteReader())
+                    while (r.Read())
+                    {
+                        Match scale = Regex.Match(r.GetString(2), @"^\s*(decimal|numeric)\s*\(\s*\d+\s*,\s*(\d+)\s*\)", RegexOptions.IgnoreCase);
+                        if (scale.Success) columns.Add((r.GetString(0), r.GetString(1), int.Parse(scale.Groups[2].Value)));
+                    }
+            }
+            foreach (var table in columns.GroupBy(c => c.Table))
+            {
+                string set = string.Join(", ", table.Select(c => "[" + c.Column + "] = CASE WHEN typeof([" + c.Column + "]) = 'real' THEN round([" + c.Column + "], " + c.Scale + ") ELSE [" + c.Column + "] END"));
+                string names = string.Join(", ", table.Select(c => "[" + c.Column + "]"));
+                string body = " ON [" + table.Key + "] BEGIN UPDATE [" + table.Key + "] SET " + set + " WHERE rowid = NEW.rowid; END;";
+                Run("CREATE TRIGGER IF NOT EXISTS [" + table.Key + "_decimal_insert] AFTER INSERT" + body
+                    + "CREATE TRIGGER IF NOT EXISTS [" + table.Key + "_decimal_update] AFTER UPDATE OF " + names + body,
+                    new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase), null);
+            }
         }
 
         /// <summary>

@@ -20,6 +20,10 @@
 --   Server error (SqlException on the client) when it yields a row, and the procedure stops, e.g.
 --       SELECT 'Budget exceeded' AS RAISERROR WHERE @Amount > @Balance;
 -- * INSERT, UPDATE and DELETE report their row counts (what ExecuteNonQuery returns).
+-- * Decimals are SQLite reals: a value stored in a DECIMAL(p,s) column is rounded to s places
+--   (the store adds triggers for that), and an amount a procedure computes and then compares or
+--   answers without storing it is rounded so too, e.g. round(SUM(Amount), 2); a message shows it
+--   with printf('%.15g', ...), which leaves out a whole number's ".0".
 -- * A table-valued parameter @Name is the temporary table Name for the call (it hides a table of
 --   that name, so none is named so); its columns take the
 --   names of a line "-- TABLE @Name (ColumnA, ColumnB, ...)" in the procedure, in order.

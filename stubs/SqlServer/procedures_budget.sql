@@ -36,14 +36,14 @@ VALUES (@WB_Id, @TaskNo, @Amount, @Ref_Type, @Ref_Id, @Remark, @UserName, @CompN
 
 -- PROCEDURE SP_PODValidatedForBudget
 -- An order line's net amount must fit the balance of the budget heads of its requisitions.
-SELECT COALESCE(SUM(b.Release_Balance_Budget), 0) AS "@Balance" FROM WBSBudget b
+SELECT round(COALESCE(SUM(b.Release_Balance_Budget), 0), 2) AS "@Balance" FROM WBSBudget b
 WHERE b.WB_Id IN (SELECT r.WB_Id FROM Requisition r WHERE r.ProjNo = @ProjNo AND ',' || replace(@REQIDs, ' ', '') || ',' LIKE '%,' || r.REQ_Id || ',%');
-SELECT 'Order amount ' || @POD_NetAmt || ' exceeds the budget balance ' || @Balance || '.' AS RAISERROR WHERE @POD_NetAmt > @Balance;
+SELECT 'Order amount ' || @POD_NetAmt || ' exceeds the budget balance ' || printf('%.15g', @Balance) || '.' AS RAISERROR WHERE @POD_NetAmt > @Balance;
 
 -- PROCEDURE SP_Web_ValidateBudgetConsumption
-SELECT COALESCE(SUM(b.Release_Balance_Budget), 0) AS "@Balance" FROM WBSBudget b
+SELECT round(COALESCE(SUM(b.Release_Balance_Budget), 0), 2) AS "@Balance" FROM WBSBudget b
 WHERE b.WB_Id IN (SELECT r.WB_Id FROM Requisition r WHERE r.ProjNo = @ProjNo AND ',' || replace(@REQIds, ' ', '') || ',' LIKE '%,' || r.REQ_Id || ',%');
-SELECT 'Order amount ' || @POD_NetAmt || ' exceeds the budget balance ' || @Balance || '.' AS RAISERROR WHERE @POD_NetAmt > @Balance;
+SELECT 'Order amount ' || @POD_NetAmt || ' exceeds the budget balance ' || printf('%.15g', @Balance) || '.' AS RAISERROR WHERE @POD_NetAmt > @Balance;
 
 -- PROCEDURE SP_BudgetConsumed
 -- Confirms the consumption entries recorded for document @No of type @Mode.
@@ -71,8 +71,8 @@ SELECT 'The budget of task ' || @Pur_BillNo || ' is valid till ' || date(ValidTi
 FROM WBSBudget WHERE ProjNo = @ProjNo AND TaskNo = @Pur_BillNo AND date(@WO_Date) > date(ValidTill_Date);
 
 -- PROCEDURE SP_RequisitionHeader_ValidateForBudget
-SELECT 'Quantity ' || @Qty || ' exceeds the budgeted quantity left ' || (m.Budget_Qty - m.Consumed_Qty) || '.' AS RAISERROR
-FROM MaterialBudget m WHERE m.WB_Id = @Parent_Budget_Id AND m.Material_Id = @Material_Id AND @Qty > m.Budget_Qty - m.Consumed_Qty;
+SELECT 'Quantity ' || @Qty || ' exceeds the budgeted quantity left ' || printf('%.15g', round(m.Budget_Qty - m.Consumed_Qty, 3)) || '.' AS RAISERROR
+FROM MaterialBudget m WHERE m.WB_Id = @Parent_Budget_Id AND m.Material_Id = @Material_Id AND @Qty > round(m.Budget_Qty - m.Consumed_Qty, 3);
 SELECT 'Material ' || @Material_Id || ' has no budget under head ' || @Parent_Budget_Id || '.' AS RAISERROR
 WHERE NOT EXISTS (SELECT 1 FROM MaterialBudget WHERE WB_Id = @Parent_Budget_Id AND Material_Id = @Material_Id);
 

@@ -37,10 +37,12 @@ SELECT d.DTD_Id, d.DT_Id, d.Control_Type_Id, d.Control_Type, d.Property FROM Dis
 WHERE t.GUID = @GUID AND (@DT_ID = 0 OR t.DT_Id = @DT_ID) ORDER BY d.DT_Id, d.DTD_Id;
 
 -- PROCEDURE SP_Web_Get_Display_Theme_User
--- The details of the theme the user has chosen (by @DTU_ID, or by user name when it is 0).
+-- The details of the theme the user has chosen (by @DTU_ID, or by user name when it is 0), then their count.
 SELECT u.DTU_Id, u.DT_Id, u.User_Name, u.GUID, d.Control_Type, d.Property
 FROM DisplayThemeUser u JOIN Display_Theme_Detail d ON d.DT_Id = u.DT_Id
 WHERE (@DTU_ID = 0 AND u.User_Name = @User_Name) OR u.DTU_Id = @DTU_ID ORDER BY d.DTD_Id;
+SELECT COUNT(*) AS "TotalRecordCount:int" FROM DisplayThemeUser u JOIN Display_Theme_Detail d ON d.DT_Id = u.DT_Id
+WHERE (@DTU_ID = 0 AND u.User_Name = @User_Name) OR u.DTU_Id = @DTU_ID;
 
 -- PROCEDURE SP_Web_Display_Theme_Delete
 DELETE FROM Display_Theme_Detail WHERE DT_Id = (SELECT DT_Id FROM DisplayTheme WHERE DT_Id = @DT_Id AND GUID = @GUID);
@@ -54,7 +56,7 @@ JOIN ModuleSubscription s ON s.ModuleId = m.Module_Id AND s.GUID = @GUID AND s.I
 JOIN RoleModule r ON r.ModuleId = m.Module_Id JOIN Users u ON u.RoleId = r.RoleId AND u.UserName = @User_Name AND u.GUID = @GUID
 WHERE m.IsActive = 1 ORDER BY m.Serial_No, m.Module_Id;
 SELECT n.Menu_Id, n.Menu_Name, n.Menu_Caption, n.Serial_No, n.Module_Id, n.Navigation_URL, n.Menu_Type, n.ImageUrl FROM Menu n
-JOIN ModuleSubscription s ON s.ModuleId = n.Module_Id AND s.GUID = @GUID AND s.IsActive = 1
+JOIN Module m ON m.Module_Id = n.Module_Id AND m.IsActive = 1 JOIN ModuleSubscription s ON s.ModuleId = n.Module_Id AND s.GUID = @GUID AND s.IsActive = 1
 JOIN RoleModule r ON r.ModuleId = n.Module_Id JOIN Users u ON u.RoleId = r.RoleId AND u.UserName = @User_Name AND u.GUID = @GUID
 ORDER BY n.Module_Id, n.Serial_No;
 
@@ -78,16 +80,17 @@ SELECT MAX(Speech_id) AS "@Speech_id" FROM SpeechCommand WHERE @Speech_id = 0 HA
 DELETE FROM SpeechCommand WHERE User_Name = @User_Name AND GUID = @GUID AND ',' || replace(@Speech_ids, ' ', '') || ',' LIKE '%,' || Speech_id || ',%';
 
 -- PROCEDURE SP_WEB_FetchSpeechCommand
--- The menu address of the user's spoken command.
-SELECT n.Navigation_URL AS MenuURL FROM SpeechCommand c JOIN Menu n ON n.Menu_Id = c.Menu_id
+-- The command and the menu address of the user's spoken command.
+SELECT c.Speech_id, n.Navigation_URL AS MenuURL FROM SpeechCommand c JOIN Menu n ON n.Menu_Id = c.Menu_id
 WHERE lower(trim(c.Command)) = lower(trim(@Command)) AND c.User_Name = @User_Name AND c.GUID = @GUID;
 
 -- PROCEDURE SP_Web_GetPatchReleaseDetails
--- The releases of the modules the GUID subscribes to (or of @Module_Id), searched by name, version
+-- The releases of the active modules the GUID has an active subscription to (or of @Module_Id), searched by name, version
 -- or description, a page of them (@PageIndex from 0), then their count. Status is the latest
 -- application of the release (0 when none).
 DROP TABLE IF EXISTS temp.Releases;
-CREATE TEMP TABLE Releases AS SELECT p.PatchRelease_Id FROM PatchRelease p JOIN ModuleSubscription s ON s.ModuleId = p.Module_Id AND s.GUID = @GUID
+CREATE TEMP TABLE Releases AS SELECT p.PatchRelease_Id FROM PatchRelease p JOIN ModuleSubscription s ON s.ModuleId = p.Module_Id AND s.GUID = @GUID AND s.IsActive = 1
+JOIN Module m ON m.Module_Id = p.Module_Id AND m.IsActive = 1
 WHERE (@Module_Id = 0 OR p.Module_Id = @Module_Id)
   AND (@Search_Criteria = '' OR p.Patch_Name LIKE '%' || @Search_Criteria || '%' OR p.Patch_Version LIKE '%' || @Search_Criteria || '%' OR p.Patch_Description LIKE '%' || @Search_Criteria || '%');
 SELECT p.Patch_Version, p.Patch_Name, p.Patch_Description, p.Module_Id, m.Module_Name, p.Build_Version,

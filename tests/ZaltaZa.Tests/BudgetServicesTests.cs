@@ -32,6 +32,11 @@ namespace ZaltaZa.Tests
             Post("ConsumeBudget", "{\"_BudgetConsumeRecovery\":{\"WB_Id\":1,\"TaskNo\":100,\"Amount\":-50,\"Ref_Type\":3,\"Ref_Id\":8}}");
             Assert.Contains("\"Release_Balance_Budget\":799.5", Post("GetBudgetBalanceById", "{\"BudgetHeadId\":1}"));
             Assert.Contains("\"Release_Balance_Budget\":799.5", Post("GetBudgetBalance", "{\"BudgetHeadId\":\"1,2\"}"));
+
+            TestHost.Sql("UPDATE WBSBudget SET Release_Balance_Budget = 1000.30 WHERE WB_Id = 3");
+            Post("ConsumeBudget", "{\"_BudgetConsumeRecovery\":{\"WB_Id\":3,\"Amount\":0.10,\"Ref_Type\":1,\"Ref_Id\":9}}");
+            Assert.Contains("\"IsSuccess\":true", Post("ConsumeBudget", "{\"_BudgetConsumeRecovery\":{\"WB_Id\":3,\"Amount\":1000.20,\"Ref_Type\":1,\"Ref_Id\":9}}"));
+            Assert.Equal("0", Balance(3));
         }
 
         [Fact]

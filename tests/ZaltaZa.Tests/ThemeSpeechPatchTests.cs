@@ -13,12 +13,13 @@ namespace ZaltaZa.Tests
         {
             TestHost.Sql("DELETE FROM DisplayTheme; DELETE FROM Display_Theme_Detail; DELETE FROM DisplayThemeUser; DELETE FROM SpeechCommand; DELETE FROM Menu;"
                 + "DELETE FROM Module; DELETE FROM ModuleSubscription; DELETE FROM RoleModule; DELETE FROM Users WHERE UserId = 31; DELETE FROM PatchRelease; DELETE FROM PatchApplication;"
-                + "INSERT INTO Module (Module_Id, Module_Name, Virtual_Directory, Serial_No, IsActive) VALUES (1, 'Purchase', 'pur', 1, 1), (2, 'Stores', 'st', 2, 1), (3, 'Payroll', 'pay', 3, 1);"
-                + "INSERT INTO ModuleSubscription (GUID, ModuleId, IsActive) VALUES (1, 1, 1), (1, 2, 1); INSERT INTO RoleModule VALUES (5, 1);"
+                + "INSERT INTO Module (Module_Id, Module_Name, Virtual_Directory, Serial_No, IsActive) VALUES (1, 'Purchase', 'pur', 1, 1), (2, 'Stores', 'st', 2, 1), (3, 'Payroll', 'pay', 3, 1), (4, 'Hostel', 'hos', 4, 1);"
+                + "INSERT INTO ModuleSubscription (GUID, ModuleId, IsActive) VALUES (1, 1, 1), (1, 2, 1), (1, 4, 0); INSERT INTO RoleModule VALUES (5, 1);"
                 + "INSERT INTO Users (UserId, UserName, RoleId, GUID) VALUES (31, 'meera', 5, 1);"
                 + "INSERT INTO Menu VALUES (10, 1, 'PO', 'Purchase orders', 1, 'pur/po.aspx', 1, ''), (20, 2, 'Issue', 'Issues', 1, 'st/issue.aspx', 1, '');"
                 + "INSERT INTO PatchRelease VALUES (1, '1.0.1', 'Tax fix', 'GST rounding', 1, '101', '2026-01-10', 'p/101.zip'), (2, '1.0.2', 'Report', 'New report', 1, '102', '2026-02-10', 'p/102.zip'),"
-                + " (3, '2.0.0', 'Stock', 'Stock audit', 2, '200', '2026-03-10', 'p/200.zip'), (4, '9.0.0', 'Payroll', 'Not subscribed', 3, '900', '2026-03-11', 'p/900.zip');");
+                + " (3, '2.0.0', 'Stock', 'Stock audit', 2, '200', '2026-03-10', 'p/200.zip'), (4, '9.0.0', 'Payroll', 'Not subscribed', 3, '900', '2026-03-11', 'p/900.zip'),"
+                + " (5, '4.0.0', 'Hostel', 'Subscription inactive', 4, '400', '2026-03-12', 'p/400.zip');");
         }
 
         static string Theme(int id, string name) =>
@@ -40,7 +41,10 @@ namespace ZaltaZa.Tests
             string themes = Post("ThemeService.svc/GetDisplayTheme", "{\"DT_Id\":0,\"GUID\":1,\"User_Name\":\"meera\"}");
             Assert.Contains("\"Data\":\"" + light + "\"", themes);
             Assert.Contains("\"Property\":\"bg:night\"", themes);
-            Assert.Contains("\"Property\":\"bg:light\"", Post("ThemeService.svc/GetDisplayThemeUser", "{\"DTU_Id\":0,\"User_Name\":\"meera\"}"));
+            Assert.Contains("\"TotalRecordCount\":0", Post("ThemeService.svc/GetDisplayThemeUser", "{\"DTU_Id\":0,\"User_Name\":\"nobody\"}"));
+            string chosen = Post("ThemeService.svc/GetDisplayThemeUser", "{\"DTU_Id\":0,\"User_Name\":\"meera\"}");
+            Assert.Contains("\"Property\":\"bg:light\"", chosen);
+            Assert.Contains("\"TotalRecordCount\":1", chosen);
 
             Assert.Contains("\"IsSuccess\":true", Post("ThemeService.svc/DeleteDisplayTheme", "{\"DT_Id\":" + dark + ",\"GUID\":1}"));
             Assert.Equal("0", TestHost.Sql("SELECT COUNT(*) FROM Display_Theme_Detail WHERE DT_Id = " + dark));
@@ -65,7 +69,9 @@ namespace ZaltaZa.Tests
             Assert.Contains("already in use", Post("SpeechRecognitionService.svc/AddEditSpeechCommand", Command(0, "Show Orders")));
             Assert.Contains("\"TotalRecordCount\":2", Post("SpeechRecognitionService.svc/ViewSpeechCommandList", "{\"User_Name\":\"meera\",\"GUID\":1,\"Module_id\":1}"));
 
-            Assert.Contains("\"Data\":\"pur\\/po.aspx\"", Post("SpeechRecognitionService.svc/FetchSpeechCommand", "{\"User_Name\":\"meera\",\"GUID\":1,\"Command\":\"Show Orders\"}"));
+            string fetched = Post("SpeechRecognitionService.svc/FetchSpeechCommand", "{\"User_Name\":\"meera\",\"GUID\":1,\"Command\":\"Show Orders\"}");
+            Assert.Contains("\"Data\":\"pur\\/po.aspx\"", fetched);
+            Assert.Contains("\"Speech_id\":" + first + "}", fetched);
             Assert.Contains("\"Data\":\"\"", Post("SpeechRecognitionService.svc/FetchSpeechCommand", "{\"User_Name\":\"meera\",\"GUID\":1,\"Command\":\"open orders\"}"));
 
             Assert.Contains("\"Data\":\"2\"", Post("SpeechRecognitionService.svc/DeleteSpeechCommand", "{\"User_Name\":\"meera\",\"GUID\":1,\"Speech_ids\":\"" + first + "," + second + "\"}"));
@@ -85,6 +91,7 @@ namespace ZaltaZa.Tests
             Assert.Contains("\"Patch_Name\":\"Stock\"", page);
             Assert.DoesNotContain("Tax fix", page);
             Assert.DoesNotContain("Payroll", page);
+            Assert.DoesNotContain("Hostel", page);
             Assert.Contains("\"Patch_Name\":\"Tax fix\"", Post("UpdatePatch.svc/GetPatchReleaseDetails", "{\"GUID\":1,\"Module_Id\":1,\"Search_Criteria\":\"GST\",\"PageIndex\":0,\"PageSize\":10}"));
 
             Assert.Contains("\"IsSuccess\":true", Post("UpdatePatch.svc/SavePatchApplication", "{\"PatchRelease_Id\":1,\"Application_By\":\"meera\",\"Status\":2,\"Remark\":\"done\"}"));
