@@ -2,7 +2,8 @@
 -- comes in as 1900-01-01 and then bounds nothing. Lists of ids come as text separated by commas,
 -- or as a table (@GSTVouchersForPayload, @Typ_GSPGSTTransList) of GST_Trans_Id. Browses page as in
 -- procedures_supplier.sql.
-CREATE TABLE IF NOT EXISTS Company (Company_No INT PRIMARY KEY, Name NVARCHAR(200), GSTIN NVARCHAR(20), State_Id INT);
+CREATE TABLE IF NOT EXISTS Company (Company_No INT PRIMARY KEY, Name NVARCHAR(200), GSTIN NVARCHAR(20), State_Id INT, UPI_ID NVARCHAR(100), Bank_ACC_No NVARCHAR(50),
+    IFSC NVARCHAR(20));
 CREATE TABLE IF NOT EXISTS GST_Trans_Header (GST_Trans_Id INT PRIMARY KEY, Company_No INT, Acc_Year INT, GUID INT, Inward INT DEFAULT 0,
     Voucher_Type_No INT, Voucher_Type_Name NVARCHAR(100), Voucher_No INT, DocType NVARCHAR(10), DocNo NVARCHAR(50), Doc_Date DATETIME,
     SupplyType NVARCHAR(10), ReverseCharge NVARCHAR(1), Party_GSTIN NVARCHAR(20), Party_Name NVARCHAR(200), Party_State_Code NVARCHAR(5), State_Id INT,
@@ -26,33 +27,38 @@ CREATE TABLE IF NOT EXISTS GSP_Status (Status_Type INT, Status_Id INT, Status_Na
 -- PROCEDURE SP_Web_Validate_PayloadData
 -- The faults that keep each voucher from an e-invoice payload, one row a fault.
 -- TABLE @GSTVouchersForPayload (GST_Trans_Id, Vocher_ID)
-SELECT h.Voucher_Type_Name, 'Buyer' AS Section_Name, 'GSTIN' AS Field_Name, 'Buyer GSTIN of ' || h.DocNo || ' is missing.' AS ErrorDesc, @Username AS UserName, @Hostname AS HostName
+SELECT h.Acc_Year AS Acc_year, h.Voucher_Type_No, h.Voucher_Type_Name, h.Voucher_No, h.GUID, 'Buyer' AS Section_Name, 'GSTIN' AS Field_Name,
+    'Buyer GSTIN of ' || h.DocNo || ' is missing.' AS ErrorDesc, @Username AS UserName, @Hostname AS HostName
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id WHERE COALESCE(h.Party_GSTIN, '') = ''
 UNION ALL
-SELECT h.Voucher_Type_Name, 'Document', 'DocNo', 'Document number of voucher ' || h.Voucher_No || ' is missing.', @Username, @Hostname
+SELECT h.Acc_Year, h.Voucher_Type_No, h.Voucher_Type_Name, h.Voucher_No, h.GUID, 'Document', 'DocNo', 'Document number of voucher ' || h.Voucher_No || ' is missing.', @Username, @Hostname
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id WHERE COALESCE(h.DocNo, '') = ''
 UNION ALL
-SELECT h.Voucher_Type_Name, 'Items', 'Item', h.DocNo || ' has no items.', @Username, @Hostname
+SELECT h.Acc_Year, h.Voucher_Type_No, h.Voucher_Type_Name, h.Voucher_No, h.GUID, 'Items', 'Item', h.DocNo || ' has no items.', @Username, @Hostname
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id WHERE NOT EXISTS (SELECT 1 FROM GST_Trans_Item i WHERE i.GST_Trans_Id = h.GST_Trans_Id)
 UNION ALL
-SELECT '', 'Document', 'GST_Trans_Id', 'Voucher ' || p.GST_Trans_Id || ' not found.', @Username, @Hostname
+SELECT NULL, NULL, '', NULL, NULL, 'Document', 'GST_Trans_Id', 'Voucher ' || p.GST_Trans_Id || ' not found.', @Username, @Hostname
 FROM temp.GSTVouchersForPayload p WHERE NOT EXISTS (SELECT 1 FROM GST_Trans_Header h WHERE h.GST_Trans_Id = p.GST_Trans_Id);
 
 -- PROCEDURE SP_Web_Get_GSTPayloadData
 -- The vouchers' headers, parties (seller and buyer) and items.
 -- TABLE @GSTVouchersForPayload (GST_Trans_Id, Vocher_ID)
-SELECT h.GST_Trans_Id, 'INV' AS DocType1, h.DocType AS DocType2, h.DocNo, strftime('%d/%m/%Y', h.Doc_Date) AS DocDate, h.SupplyType, h.ReverseCharge,
-    h.AssessableValue, h.CGST, h.SGST, h.IGST, h.CESS, h.TotalValue, c.GSTIN AS GSTN, h.AckNo, strftime('%d/%m/%Y %H:%M', h.AckDt) AS AckDt, h.Irn AS IRN,
-    h.SignedQRCode, @Username AS UserName, @Hostname AS HostName
+SELECT h.GST_Trans_Id, h.GST_Trans_Id AS DocId, h.GST_Trans_Id AS GSTTransHeaderId, h.Company_No AS CompanyNo, h.Acc_Year AS AccYear, h.GUID,
+    h.Voucher_Type_No AS VoucherTypeNo, h.Voucher_No AS VoucherNo, 'INV' AS DocType1, h.DocType AS DocType2, h.DocNo, strftime('%d/%m/%Y', h.Doc_Date) AS DocDate,
+    h.SupplyType, h.ReverseCharge, h.AssessableValue, h.CGST, h.SGST, h.IGST, h.CESS, h.TotalValue, c.GSTIN AS GSTN, h.AckNo,
+    strftime('%d/%m/%Y %H:%M', h.AckDt) AS AckDt, h.Irn AS IRN, h.SignedQRCode, h.EwbNo AS EwayBillNo, strftime('%d/%m/%Y %H:%M', h.EwbDt) AS EwayBillDate,
+    strftime('%d/%m/%Y %H:%M', h.EwbValidTill) AS EwayBillValidTill, h.Doc_Portal_Remarks AS DocRemarks, h.Invoice_Cancel_By,
+    strftime('%d/%m/%Y %H:%M', h.Invoice_Cancel_Date) AS Invoice_Cancel_Date, @Username AS UserName, @Hostname AS HostName
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id LEFT JOIN Company c ON c.Company_No = h.Company_No ORDER BY h.GST_Trans_Id;
-SELECT c.GSTIN, c.Name AS LegalName, c.Name AS TradeName, CAST(c.State_Id AS TEXT) AS StateCode, 'Seller' AS PartyType
+SELECT h.GST_Trans_Id, h.GST_Trans_Id AS DocId, c.GSTIN, c.Name AS LegalName, c.Name AS TradeName, NULL AS PointOfSale, CAST(c.State_Id AS TEXT) AS StateCode,
+    'Seller' AS PartyType
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id JOIN Company c ON c.Company_No = h.Company_No
 UNION ALL
-SELECT h.Party_GSTIN, h.Party_Name, h.Party_Name, h.Party_State_Code, 'Buyer'
+SELECT h.GST_Trans_Id, h.GST_Trans_Id, h.Party_GSTIN, h.Party_Name, h.Party_Name, h.Party_State_Code, h.Party_State_Code, 'Buyer'
 FROM GST_Trans_Header h JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = h.GST_Trans_Id;
-SELECT i.GST_Trans_Id, i.GST_Trans_Id AS DocId, i.SrNo, i.ItemDescription, i.HSN, i.Quantity, i.UOM, i.RATE, i.Amount, i.AssessableValue, i.GSTNetRate,
-    i.CGST, i.SGST, i.IGST, i.CESS, i.TotalValue
-FROM GST_Trans_Item i JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = i.GST_Trans_Id ORDER BY i.GST_Trans_Id, i.SrNo;
+SELECT i.GST_Trans_Id, i.GST_Trans_Id AS DocId, i.SrNo, i.ItemDescription, h.SupplyType, i.HSN, i.Quantity, i.UOM, i.RATE, i.Amount, i.AssessableValue,
+    i.GSTNetRate, i.CGST, i.SGST, i.IGST, i.CESS, i.TotalValue
+FROM GST_Trans_Item i JOIN temp.GSTVouchersForPayload p ON p.GST_Trans_Id = i.GST_Trans_Id JOIN GST_Trans_Header h ON h.GST_Trans_Id = i.GST_Trans_Id ORDER BY i.GST_Trans_Id, i.SrNo;
 
 -- PROCEDURE SP_Web_GSTVoucher_IRN_Update
 -- Stores what the portal answered for a voucher's e-invoice.
@@ -97,7 +103,10 @@ WHERE ',' || replace(@GST_Trans_Ids, ' ', '') || ',' LIKE '%,' || GST_Trans_Id |
 SELECT Status_Id, Status_Name FROM GSP_Status WHERE Status_Type = @Status_Type ORDER BY Status_Id;
 
 -- PROCEDURE SP_GET_GSTDataForB2CQRCode
-SELECT h.GST_Trans_Id, c.GSTIN AS Supplier_GSTIN, h.DocNo, strftime('%d/%m/%Y', h.Doc_Date) AS DocDate, h.TotalValue, h.CGST, h.SGST, h.IGST, h.CESS
+-- The QR code data of the listed vouchers to unregistered buyers; GST_Value is the sum of their taxes.
+SELECT h.GST_Trans_Id, c.GSTIN AS GSTIN_No, c.UPI_ID, c.Bank_ACC_No, c.IFSC, h.DocNo AS Invoice_No, strftime('%d/%m/%Y', h.Doc_Date) AS Invoice_Date,
+    h.TotalValue AS Invoice_Value, round(COALESCE(h.CGST, 0) + COALESCE(h.SGST, 0) + COALESCE(h.IGST, 0) + COALESCE(h.CESS, 0), 2) AS "GST_Value:decimal(18,2)",
+    h.CGST, h.SGST, h.IGST, h.CESS
 FROM GST_Trans_Header h LEFT JOIN Company c ON c.Company_No = h.Company_No
 WHERE ',' || replace(@GST_Trans_Ids, ' ', '') || ',' LIKE '%,' || h.GST_Trans_Id || ',%' AND COALESCE(h.Party_GSTIN, '') = '' ORDER BY h.GST_Trans_Id;
 
@@ -125,7 +134,7 @@ WHERE Company_No = @Company_No AND Inward = 1
   AND (date(@From_Date) = '1900-01-01' OR date(Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(Doc_Date) <= date(@To_Date))
   AND (@State_Id = 0 OR State_Id = @State_Id) AND (COALESCE(@GSP_Status_Id, '') IN ('', '0') OR GSP_Status_Id = CAST(@GSP_Status_Id AS INT))
   AND Voucher_Posting_Status = @Voucher_Posting_Status AND (@SearchText = '' OR DocNo LIKE '%' || @SearchText || '%' OR Party_Name LIKE '%' || @SearchText || '%')
-  AND Is_PartyRegistered = @Is_PartyRegistered AND (@Reco_Type = 0 OR Reco_Type = @Reco_Type);
+  AND Is_PartyRegistered = @Is_PartyRegistered AND (COALESCE(@Reco_Type, '') IN ('', '0') OR Reco_Type = CAST(@Reco_Type AS INT));
 SELECT h.GST_Trans_Id, h.Voucher_Type_Name, h.DocNo, h.Doc_Date, h.Party_GSTIN, h.Party_Name, h.TotalValue, h.GSP_Portal_RecoStatus_Id, h.Reco_Status_Name
 FROM GST_Trans_Header h JOIN temp.Vouchers v ON v.GST_Trans_Id = h.GST_Trans_Id ORDER BY h.Doc_Date, h.GST_Trans_Id
 LIMIT CASE WHEN @PageSize > 0 THEN @PageSize ELSE -1 END OFFSET @PageIndex * @PageSize;
@@ -143,7 +152,9 @@ ORDER BY h.GST_Trans_Id;
 SELECT i.GST_Trans_Id, i.CGST AS cgstAmt, i.SGST AS sgstAmt, i.HSN AS hsnCd, i.GSTNetRate AS rt, i.IGST AS igstAmt, i.UOM AS uqc, i.AssessableValue AS txVal,
     i.ItemDescription AS "desc", i.Quantity AS qty, i.CESS AS cesAmt
 FROM GST_Trans_Item i JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = i.GST_Trans_Id JOIN GST_Trans_Header h ON h.GST_Trans_Id = i.GST_Trans_Id
-WHERE h.Company_No = @Company_No AND h.Inward = 0 ORDER BY i.GST_Trans_Id, i.SrNo;
+WHERE h.Company_No = @Company_No AND h.Inward = 0
+  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
+ORDER BY i.GST_Trans_Id, i.SrNo;
 
 -- PROCEDURE SP_Get_GSTR2_JSON_Data
 -- TABLE @Typ_GSPGSTTransList (GST_Trans_Id)
@@ -156,7 +167,9 @@ ORDER BY h.GST_Trans_Id;
 SELECT i.GST_Trans_Id, i.CGST AS cgstAmt, i.SGST AS sgstAmt, i.HSN AS hsnCd, i.GSTNetRate AS rt, i.IGST AS igstAmt, i.UOM AS uqc, i.AssessableValue AS txVal,
     i.ItemDescription AS "desc", i.Quantity AS qty, i.CESS AS cesAmt
 FROM GST_Trans_Item i JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = i.GST_Trans_Id JOIN GST_Trans_Header h ON h.GST_Trans_Id = i.GST_Trans_Id
-WHERE h.Company_No = @Company_No AND h.Inward = 1 ORDER BY i.GST_Trans_Id, i.SrNo;
+WHERE h.Company_No = @Company_No AND h.Inward = 1
+  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
+ORDER BY i.GST_Trans_Id, i.SrNo;
 
 -- PROCEDURE SP_Web_GetGSTVoucherBrowserFilterMasters
 -- The browse filters of a company: its states, GSP statuses, reconciliation statuses and voucher types.

@@ -24,22 +24,28 @@ namespace ZaltaZa.Tests
         public void GSPDL_validates_reads_and_records_e_invoices_and_returns()
         {
             TestHost.Sql("DELETE FROM Company; DELETE FROM GST_Trans_Header; DELETE FROM GST_Trans_Item; DELETE FROM GST_Document_ErrorLog; DELETE FROM GSP_Status;"
-                + "INSERT INTO Company VALUES (1, 'Acme', '27AAACA0000A1Z5', 27);"
-                + "INSERT INTO GST_Trans_Header (GST_Trans_Id, Company_No, Acc_Year, GUID, Inward, Voucher_Type_Name, Voucher_No, DocType, DocNo, Doc_Date, Party_GSTIN, Party_Name, State_Id, TotalValue, Voucher_Posting_Status)"
-                + " VALUES (501, 1, 2026, 1, 0, 'Sales', 1, 'INV', 'S-1', '2026-04-02', '29BBB', 'Bolt', 27, 118, 1), (502, 1, 2026, 1, 0, 'Sales', 2, 'INV', 'S-2', '2026-05-02', '', 'Walk-in', 27, 59, 1);"
+                + "INSERT INTO Company VALUES (1, 'Acme', '27AAACA0000A1Z5', 27, 'acme@upi', '0123', 'BANK0001');"
+                + "INSERT INTO GST_Trans_Header (GST_Trans_Id, Company_No, Acc_Year, GUID, Inward, Voucher_Type_No, Voucher_Type_Name, Voucher_No, DocType, DocNo, Doc_Date, Party_GSTIN, Party_Name, State_Id, TotalValue, Voucher_Posting_Status, Is_PartyRegistered, Reco_Type)"
+                + " VALUES (501, 1, 2026, 1, 0, 4, 'Sales', 1, 'INV', 'S-1', '2026-04-02', '29BBB', 'Bolt', 27, 118, 1, 1, 0), (502, 1, 2026, 1, 0, 4, 'Sales', 2, 'INV', 'S-2', '2026-05-02', '', 'Walk-in', 27, 59, 1, 0, 0),"
+                + " (503, 1, 2026, 1, 1, 6, 'Purchase', 3, 'INV', 'P-3', '2026-05-03', '29CCC', 'Cable', 27, 10, 1, 1, 2);"
                 + "INSERT INTO GST_Trans_Item (GST_Trans_Id, SrNo, ItemDescription, HSN, Quantity, AssessableValue, IGST, TotalValue) VALUES (501, 1, 'Rebar', '7214', 10, 100, 18, 118);"
                 + "INSERT INTO GSP_Status VALUES (2, 3, 'Matched');");
             var gsp = new GSPDL();
             var payload = new GSTVoucherPayloadFilter { Username = "asha", Hostname = "pc", lstData = new List<GSTVoucherPayload> { new GSTVoucherPayload { GST_Trans_Id = 501 }, new GSTVoucherPayload { GST_Trans_Id = 502 } } };
-            Assert.Equal(new[] { "Buyer GSTIN of S-2 is missing.", "S-2 has no items." }, gsp.ValidateEInvoice(payload).Select(l => l.ErrorDesc));
+            List<GSTVoucherValidateLog> log = gsp.ValidateEInvoice(payload);
+            Assert.Equal(new[] { "Buyer GSTIN of S-2 is missing.", "S-2 has no items." }, log.Select(l => l.ErrorDesc));
+            Assert.Equal("2026|4|2|1", string.Join("|", log[0].Acc_year, log[0].Voucher_Type_No, log[0].Voucher_No, log[0].GUID));
             List<List<object>> data = gsp.GetInvoiceData(payload);
             Assert.Equal(new[] { "S-1", "S-2" }, data[0].Cast<GSTDocumentHeader>().Select(h => h.DocNo));
-            Assert.Equal(4, data[1].Count);
+            GSTDocumentHeader header = data[0].Cast<GSTDocumentHeader>().First();
+            Assert.Equal("501|1|2026|4|1|1", string.Join("|", header.DocId, header.CompanyNo, header.AccYear, header.VoucherTypeNo, header.VoucherNo, header.GUID));
+            Assert.Equal(new[] { 501, 501, 502, 502 }, data[1].Cast<GSTDocumentParties>().Select(p => p.DocId).OrderBy(d => d));
             Assert.Equal(118m, data[2].Cast<GSTDocumentItems>().Single().TotalValue);
 
             Assert.Equal(1, gsp.ImportEInvoiceData(1, 2026, 501, "INV", "S-1", "", "ACK-9", "", "IRN-9", "qr", null, null, null, null, null, "asha", "pc", new byte[] { 1, 2, 3 }));
             Assert.Equal("ACK-9|IRN-9||010203", TestHost.Sql("SELECT AckNo, Irn, AckDt, hex(SignedQRCode_Image) FROM GST_Trans_Header WHERE GST_Trans_Id = 501"));
             Assert.Equal(1, gsp.GSTVoucher_CancelIRN_Update(1, 2026, 501, "asha", "pc", "2026-06-01"));
+            Assert.Equal("asha", gsp.GetInvoiceData(payload)[0].Cast<GSTDocumentHeader>().First().Invoice_Cancel_By);
 
             Assert.Equal(1, gsp.GST_Document_ErrorLog_Insert(2026, 1, 2, "Buyer", "GSTIN", "missing", "asha", "pc", 1, "E1", 502, 1));
             Assert.Equal("missing", gsp.GetGST_JSON_Validate_ErrorLog(502, 2026, 1, 1).Rows[0]["ErrorDesc"]);
@@ -49,12 +55,18 @@ namespace ZaltaZa.Tests
             Assert.Equal(0, gsp.GSTR_RecoStatus_Update(new GSTR1 { GST_Trans_Ids = "501", GSP_Portal_RecoStatus_Id = 9, Status_Type = 2 }));
             Assert.Equal(1, gsp.GSTR_RecoStatus_Update(new GSTR1 { GST_Trans_Ids = "501", GSP_Portal_RecoStatus_Id = 3, Status_Type = 2, Reco_Status_Name = "Matched" }));
             Assert.Equal("Matched", gsp.GetGSTR_GSP_RECO_Status(new GSTR1 { Status_Type = 2 }).Tables[0].Rows[0]["Status_Name"]);
-            Assert.Equal("S-2", gsp.GetQRCodeDetails("501,502", "asha", "pc").Rows.Cast<DataRow>().Single()["DocNo"]);
+            DataRow qr = gsp.GetQRCodeDetails("501,502", "asha", "pc").Rows.Cast<DataRow>().Single();
+            Assert.Equal("S-2|acme@upi", qr["Invoice_No"] + "|" + qr["UPI_ID"]);
             Assert.Equal("Sales", gsp.GetGSTVoucherBrowserFilterMasters(1).Rows[0]["Voucher_Type_Name"]);
 
             Assert.Equal(1, gsp.GSTR1_Browse(Filter("2026-05-01", "2026-05-31")).Tables[0].Rows.Count);
             Assert.Equal(2, gsp.GSTR1_Browse(Filter(null, "")).Tables[1].Rows[0]["RecordCount"]);
             Assert.Equal(new[] { "S-1", "S-2" }, gsp.Get_GSTR1_JSON_Data(Filter("", "")).First().Cast<HighriseResponse.GSTInvoiceOutwordData>().Select(d => d.docNum));
+            Assert.Empty(gsp.Get_GSTR1_JSON_Data(Filter("2026-05-01", "2026-05-31"))[1]);
+            GSTR1 inward = Filter("", "");
+            inward.Is_PartyRegistered = 1;
+            inward.Reco_Type = "0";
+            Assert.Equal(1, gsp.GSTR2_Browse(inward).Tables[0].Rows.Count);
             Assert.Empty(gsp.Get_GSTR2_JSON_Data(Filter("", ""))[0]);
         }
 

@@ -8,7 +8,7 @@ Public Class UserRightAndBudgetRepositoryTests
     <Fact>
     Public Sub Rights_written_come_back_from_the_sql_text_across_catalogs()
         TestHost.Sql("DELETE FROM UserRights; DELETE FROM Project; DELETE FROM company;" &
-            "INSERT INTO Project (Projno, Projnm) VALUES (10, 'Tower A'), (11, 'Tower B'); INSERT INTO company VALUES (3, 'Acme', '', 27);")
+            "INSERT INTO Project (Projno, Projnm) VALUES (10, 'Tower A'), (11, 'Tower B'); INSERT INTO company (Company_No, Name, GSTIN, State_Id) VALUES (3, 'Acme', '', 27);")
         Dim repository As New UserRightRepository()
         For Each project As Integer In {10, 11}
             repository.InsertUpdate(New ZaltaZa.UserRight.UserRight With {.PCUserId = "u7", .RightType = 1, .RightId = project, .IsRight = If(project = 10, 1, 0), .Status = 1})
