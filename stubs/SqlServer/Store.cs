@@ -61,8 +61,8 @@ namespace SqlServerStandIn
                 using (SqliteDataReader r = cmd.ExecuteReader())
                     while (r.Read())
                     {
-                        Match scale = Regex.Match(r.GetString(2), @"^\s*(decimal|numeric)\s*\(\s*\d+\s*,\s*(\d+)\s*\)", RegexOptions.IgnoreCase);
-                        if (scale.Success) columns.Add((r.GetString(0), r.GetString(1), int.Parse(scale.Groups[2].Value)));
+                        if (KindOf(r.GetString(2), null, out int scale) == Kind.Decimal && scale >= 0)
+                            columns.Add((r.GetString(0), r.GetString(1), scale));
                     }
             }
             foreach (var table in columns.GroupBy(c => c.Table))

@@ -143,33 +143,29 @@ SELECT COUNT(*) AS "RecordCount:int" FROM temp.Vouchers;
 -- PROCEDURE SP_Get_GSTR1_JSON_Data
 -- The listed outward vouchers of the company dated in the range, as the return's documents and items.
 -- TABLE @Typ_GSPGSTTransList (GST_Trans_Id)
+DROP TABLE IF EXISTS temp.Vouchers;
+CREATE TEMP TABLE Vouchers AS SELECT h.GST_Trans_Id FROM GST_Trans_Header h JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = h.GST_Trans_Id
+WHERE h.Company_No = @Company_No AND h.Inward = 0
+  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date));
 SELECT h.GST_Trans_Id, h.SupplyType AS supType, h.DocType AS docTyp, c.GSTIN AS gstin, h.Party_Name AS cname, h.Party_GSTIN AS ctin, h.Party_State_Code AS stcd,
     strftime('%d-%m-%Y', h.Doc_Date) AS docDt, h.DocNo AS docNum, h.TotalValue AS docVal, h.Party_State_Code AS pos, h.ReverseCharge AS rchrg
-FROM GST_Trans_Header h JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = h.GST_Trans_Id LEFT JOIN Company c ON c.Company_No = h.Company_No
-WHERE h.Company_No = @Company_No AND h.Inward = 0
-  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
-ORDER BY h.GST_Trans_Id;
+FROM GST_Trans_Header h JOIN temp.Vouchers v ON v.GST_Trans_Id = h.GST_Trans_Id LEFT JOIN Company c ON c.Company_No = h.Company_No ORDER BY h.GST_Trans_Id;
 SELECT i.GST_Trans_Id, i.CGST AS cgstAmt, i.SGST AS sgstAmt, i.HSN AS hsnCd, i.GSTNetRate AS rt, i.IGST AS igstAmt, i.UOM AS uqc, i.AssessableValue AS txVal,
     i.ItemDescription AS "desc", i.Quantity AS qty, i.CESS AS cesAmt
-FROM GST_Trans_Item i JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = i.GST_Trans_Id JOIN GST_Trans_Header h ON h.GST_Trans_Id = i.GST_Trans_Id
-WHERE h.Company_No = @Company_No AND h.Inward = 0
-  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
-ORDER BY i.GST_Trans_Id, i.SrNo;
+FROM GST_Trans_Item i JOIN temp.Vouchers v ON v.GST_Trans_Id = i.GST_Trans_Id ORDER BY i.GST_Trans_Id, i.SrNo;
 
 -- PROCEDURE SP_Get_GSTR2_JSON_Data
 -- TABLE @Typ_GSPGSTTransList (GST_Trans_Id)
+DROP TABLE IF EXISTS temp.Vouchers;
+CREATE TEMP TABLE Vouchers AS SELECT h.GST_Trans_Id FROM GST_Trans_Header h JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = h.GST_Trans_Id
+WHERE h.Company_No = @Company_No AND h.Inward = 1
+  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date));
 SELECT h.GST_Trans_Id, h.SupplyType AS supType, h.DocType AS docTyp, c.GSTIN AS gstin, h.Party_Name AS cname, h.Party_GSTIN AS ctin, h.Party_State_Code AS stcd,
     strftime('%d-%m-%Y', h.Doc_Date) AS docDt, h.DocNo AS docNum, h.TotalValue AS docVal, h.Party_State_Code AS pos, h.ReverseCharge AS rchrg
-FROM GST_Trans_Header h JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = h.GST_Trans_Id LEFT JOIN Company c ON c.Company_No = h.Company_No
-WHERE h.Company_No = @Company_No AND h.Inward = 1
-  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
-ORDER BY h.GST_Trans_Id;
+FROM GST_Trans_Header h JOIN temp.Vouchers v ON v.GST_Trans_Id = h.GST_Trans_Id LEFT JOIN Company c ON c.Company_No = h.Company_No ORDER BY h.GST_Trans_Id;
 SELECT i.GST_Trans_Id, i.CGST AS cgstAmt, i.SGST AS sgstAmt, i.HSN AS hsnCd, i.GSTNetRate AS rt, i.IGST AS igstAmt, i.UOM AS uqc, i.AssessableValue AS txVal,
     i.ItemDescription AS "desc", i.Quantity AS qty, i.CESS AS cesAmt
-FROM GST_Trans_Item i JOIN temp.Typ_GSPGSTTransList t ON t.GST_Trans_Id = i.GST_Trans_Id JOIN GST_Trans_Header h ON h.GST_Trans_Id = i.GST_Trans_Id
-WHERE h.Company_No = @Company_No AND h.Inward = 1
-  AND (date(@From_Date) = '1900-01-01' OR date(h.Doc_Date) >= date(@From_Date)) AND (date(@To_Date) = '1900-01-01' OR date(h.Doc_Date) <= date(@To_Date))
-ORDER BY i.GST_Trans_Id, i.SrNo;
+FROM GST_Trans_Item i JOIN temp.Vouchers v ON v.GST_Trans_Id = i.GST_Trans_Id ORDER BY i.GST_Trans_Id, i.SrNo;
 
 -- PROCEDURE SP_Web_GetGSTVoucherBrowserFilterMasters
 -- The browse filters of a company: its states, GSP statuses, reconciliation statuses and voucher types.
