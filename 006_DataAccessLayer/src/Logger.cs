@@ -50,22 +50,24 @@ namespace DataAccessLayer
                 // file.
                 string logFile = Path.Combine(HostingEnvironment.ApplicationPhysicalPath, "AppLog", String.Format("{0:yyyy-MM-dd}",
                                  DateTime.Now) + " LogMarketingAppService.log");
-                if (!System.IO.File.Exists(logFile))
+                // One writer at a time: a second open of the file while the first writes throws.
+                lock (padlock)
                 {
-                    using (StreamWriter writer = System.IO.File.CreateText(logFile))
+                    if (!System.IO.File.Exists(logFile))
                     {
-                        // The hh format gives a 12-hour clock with no AM/PM marker, so morning and
-                        // evening times in one file look alike.
-                        writer.WriteLine(String.Format("{0:yyyy-MM-dd hh:mm:ss} __ {1}", DateTime.Now,
-                                                 strContent));
+                        using (StreamWriter writer = System.IO.File.CreateText(logFile))
+                        {
+                            writer.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss} __ {1}", DateTime.Now,
+                                                     strContent));
+                        }
                     }
-                }
-                else
-                {
-                    using (StreamWriter writer = System.IO.File.AppendText(logFile))
+                    else
                     {
-                        writer.WriteLine(String.Format("{0:yyyy-MM-dd hh:mm:ss} __ {1}", DateTime.Now,
-                                                 strContent));
+                        using (StreamWriter writer = System.IO.File.AppendText(logFile))
+                        {
+                            writer.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss} __ {1}", DateTime.Now,
+                                                     strContent));
+                        }
                     }
                 }
                 #endregion

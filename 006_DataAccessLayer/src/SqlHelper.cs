@@ -73,18 +73,18 @@ namespace DataAccessLayer
                 }
 
                 SqlDataReader dr = cmd.ExecuteReader();
-                // Output values are read while the reader is still open; SQL Server may not have
-                // set them until all result sets are consumed.
+
+                // Property names of T are matched to column names; a second result set, if
+                // present, is taken as the total row count.
+                list = ReaderToList<T>(dr);
+                // SQL Server sends output values after all result sets, so they are read once the
+                // reader is closed.
+                dr.Close();
                 if (outParams != null)
                 {
                     foreach (string pname in outParams)
                         @params[pname] = cmd.Parameters[pname].Value;
                 }
-
-
-                // Property names of T are matched to column names; a second result set, if
-                // present, is taken as the total row count.
-                list = ReaderToList<T>(dr);
                 #endregion
             }
             finally
@@ -136,6 +136,7 @@ namespace DataAccessLayer
                     dr.NextResult();
                 }
 
+                dr.Close();
                 if (outParams != null)
                 {
                     foreach (string pname in outParams)
@@ -529,10 +530,10 @@ namespace DataAccessLayer
             }
             else
             {
-                // An out-of-range page or empty table returns the whole source table itself, not a
-                // copy; if dt already belongs to a DataSet, adding it throws.
+                // An out-of-range page or empty table returns a copy of the whole source table, so
+                // a table that already belongs to a DataSet can be added too.
                 DataTable dtblcout = new DataTable();
-                dtblcout = dt;
+                dtblcout = dt.Copy();
                 dsFetchedResult.Tables.Add(dtblcout);
 
                 tbPage.Columns.Add("RecordCount", typeof(int));

@@ -123,6 +123,21 @@ namespace ZaltaZa.Tests
         }
 
         [Fact]
+        public void SqlHelper_lists_give_the_output_values_sent_after_the_rows()
+        {
+            var helper = new SqlHelper(PelnoZo.AdminConnectionString);
+            Dictionary<string, object> SignIn() => new Dictionary<string, object> { { "@UserID", 5 }, { "@GUID", 1 }, { "@ModuleId", 1 }, { "@LoggedIn", 1 },
+                { "@IPAddress", "" }, { "@MachineName", "" }, { "@Browser", "" }, { "@OperatingSystem", "" }, { "@Remarks", "" }, { "@LogID", 0 } };
+            var single = SignIn();
+            helper.GetSingleDataList<object>("SP_Web_UpdateLogin", ref single, new List<string> { "@LogID" });
+            var multiple = SignIn();
+            var lists = new List<List<object>>();
+            helper.GetMultipleDataList(ref lists, "SP_Web_UpdateLogin", ref multiple, new List<string> { "@LogID" });
+            Assert.Equal(TestHost.Sql("SELECT MAX(LogID) - 1 FROM LoginLog"), single["@LogID"].ToString());
+            Assert.Equal(TestHost.Sql("SELECT MAX(LogID) FROM LoginLog"), multiple["@LogID"].ToString());
+        }
+
+        [Fact]
         public void Budget_checks_pass_or_answer_the_refusal()
         {
             TestHost.Sql("DELETE FROM WBSBudget; DELETE FROM Requisition; DELETE FROM MaterialBudget; DELETE FROM PurchaseBill; DELETE FROM RABill;"

@@ -32,6 +32,9 @@ namespace ZaltaZa.Tests
             DataSet ds = new SqlHelper(null).FilterDataPageWise(Numbers(5), 3, 10);
             Assert.Equal(5, ds.Tables[0].Rows.Count);
             Assert.Equal(5, ds.Tables[1].Rows[0]["RecordCount"]);
+            DataTable held = Numbers(3);
+            new DataSet().Tables.Add(held);
+            Assert.Equal(3, new SqlHelper(null).FilterDataPageWise(held, 1, 10).Tables[0].Rows.Count);
         }
 
         public class Pair
