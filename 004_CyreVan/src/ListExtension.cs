@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Runtime.CompilerServices;
 
 namespace CyreVan
 {
@@ -8,19 +9,20 @@ namespace CyreVan
     public static class ListExtension
     {
         /// <summary>
-        /// A single static field is shared by every list and every T. The list argument is never
-        /// read, so the last value set is what every caller gets.
+        /// Each list keeps its own count for as long as the list lives; a list never given one
+        /// reads 0.
         /// </summary>
-        private static int _cnt;
+        private static readonly ConditionalWeakTable<object, StrongBox<int>> _cnt = new ConditionalWeakTable<object, StrongBox<int>>();
 
         public static void setTotalRecordCount<T>(this List<T> list, int value)
         {
-            _cnt = value;
+            _cnt.GetValue(list, l => new StrongBox<int>()).Value = value;
         }
 
         public static int getTotalRecordCount<T>(this List<T> list)
         {
-            return _cnt;
+            StrongBox<int> cnt;
+            return _cnt.TryGetValue(list, out cnt) ? cnt.Value : 0;
         }
     }
 }

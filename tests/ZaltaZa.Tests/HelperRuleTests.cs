@@ -37,6 +37,16 @@ namespace ZaltaZa.Tests
             Assert.Equal(3, new SqlHelper(null).FilterDataPageWise(held, 1, 10).Tables[0].Rows.Count);
         }
 
+        [Fact]
+        public void Each_list_keeps_its_own_total_record_count()
+        {
+            var page = new List<Unit>();
+            page.setTotalRecordCount(250);
+            new List<Unit>().setTotalRecordCount(3);
+            Assert.Equal(250, page.getTotalRecordCount());
+            Assert.Equal(0, new List<Unit>().getTotalRecordCount());
+        }
+
         public class Pair
         {
             public List<Unit> Units { get; set; }
