@@ -200,13 +200,19 @@ namespace ZaltaZa
                     throw new ArgumentException("Invalid file name.");
                 }
 
+                // The file goes only when it is the record's own; uploads are named
+                // <Entity_Id>_<Entity_Type>_<file>, which gives the entity to look the record up by.
+                int EntityId;
+                int.TryParse(FileName.Trim().Split('_')[0], out EntityId);
+                bool isRecordFile = objDocRepo.GetDocumentDetails(EntityTypeId, EntityId, GUID).Exists(d => d.Sr_No == SrNo && d.Uploaded_File_Name == FileName.Trim());
+
                 intResult = objDocRepo.RemoveDocument(SrNo, UserName, GUID);
 
                 baseResponse.IsSuccess = true;
 
                 if (intResult > 0)
                 {
-                    if (File.Exists(DocPath))
+                    if (isRecordFile && File.Exists(DocPath))
                     {
                         File.Delete(DocPath);
                     }

@@ -56,24 +56,28 @@ namespace ZaltaZa
                 string fileName = Path.Combine(HostingEnvironment.ApplicationPhysicalPath, "AppLog", (string.Format("{0:yyyy-MM-dd}", DateTime.Now) + " LogMarketingAppService.log"));
                 // Each local calendar day gets its own file, and every line is prefixed with the
                 // local time.
-                string stringToWrite = string.Format("{0:yyyy-MM-dd hh:mm:ss} __ {1}", DateTime.Now, strContent);
+                string stringToWrite = string.Format("{0:yyyy-MM-dd HH:mm:ss} __ {1}", DateTime.Now, strContent);
 
-                if (!File.Exists(fileName))
+                // One writer at a time: a second open of the file while the first writes throws.
+                lock (padlock)
                 {
-                    using (StreamWriter streamwriter = File.CreateText(fileName))
+                    if (!File.Exists(fileName))
                     {
-                        streamwriter.WriteLine(stringToWrite);
-                    }
-                }
-
-                else
-                {
-
-                    using (StreamWriter w = File.AppendText(fileName))
-                    {
-                        w.WriteLine(stringToWrite);
+                        using (StreamWriter streamwriter = File.CreateText(fileName))
+                        {
+                            streamwriter.WriteLine(stringToWrite);
+                        }
                     }
 
+                    else
+                    {
+
+                        using (StreamWriter w = File.AppendText(fileName))
+                        {
+                            w.WriteLine(stringToWrite);
+                        }
+
+                    }
                 }
 
             }

@@ -228,6 +228,11 @@ namespace ZaltaZa
                 {
                     throw new Exception(ex.Message);
                 }
+                finally
+                {
+                    message.Dispose();
+                    client.Dispose();
+                }
                 objBaseResponse.IsSuccess = true;
             }
             catch (Exception ex)
@@ -251,7 +256,7 @@ namespace ZaltaZa
                 strBody = strBody.Replace("#OTP_NO", objAlertSMSEmail.OTP);
                 strBody = strBody.Replace("#UserNameOrPassword", objAlertSMSEmail.UserNameOrPassword);
                 strURL = strURL.Replace("#to", objAlertSMSEmail.MobileNo);
-                strURL = strURL.Replace("#message", strBody);
+                strURL = strURL.Replace("#message", Uri.EscapeDataString(strBody));
                 strReturn = MakeWebRequest(strURL);
                 if (string.IsNullOrEmpty(strReturn))
                 {
@@ -296,15 +301,16 @@ namespace ZaltaZa
             myHttpWebReq.Method = "POST";
             myHttpWebReq.ContentType = "application/x-www-form-urlencoded";
 
-            stOut = new StreamWriter(myHttpWebReq.GetRequestStream());
-            stOut.Write(strData);
-            stOut.Close();
+            using (stOut = new StreamWriter(myHttpWebReq.GetRequestStream()))
+            {
+                stOut.Write(strData);
+            }
 
-            HttpWebResponse res = (HttpWebResponse)myHttpWebReq.GetResponse();
-            StreamReader sr = new StreamReader(res.GetResponseStream());
-
-            strReturn = sr.ReadLine();
-            sr.Close();
+            using (HttpWebResponse res = (HttpWebResponse)myHttpWebReq.GetResponse())
+            using (StreamReader sr = new StreamReader(res.GetResponseStream()))
+            {
+                strReturn = sr.ReadLine();
+            }
             return (strReturn);
         }
     }

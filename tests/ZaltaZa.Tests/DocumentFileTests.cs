@@ -49,6 +49,9 @@ namespace ZaltaZa.Tests
             Assert.Contains("\"FilePreviewUrl\":\"Temp\\/300_6_site.txt\"", Service("GetFilePreview?FileName=300_6_site.txt&EntityTypeId=6&GUID=21"));
             Assert.Equal("site map", TestHost.Get("Temp/300_6_site.txt"));
 
+            string siteNo = TestHost.Sql("SELECT Sr_No FROM Document_Log WHERE Uploaded_File_Name = '300_6_site.txt' AND GUID = 21;");
+            Service("DeleteDocument?FileName=300_6_plan.txt&EntityTypeId=6&SrNo=" + siteNo + "&UserName=asha&GUID=21");
+            Assert.True(File.Exists(Folder + "300_6_plan.txt"));
             string srNo = TestHost.Sql("SELECT Sr_No FROM Document_Log WHERE Uploaded_File_Name = '300_6_plan.txt' AND GUID = 21;");
             Assert.Contains("\"IsSuccess\":true", Service("DeleteDocument?FileName=300_6_plan.txt&EntityTypeId=6&SrNo=" + srNo + "&UserName=asha&GUID=21"));
             Assert.False(File.Exists(Folder + "300_6_plan.txt"));
