@@ -20,7 +20,7 @@ Public Class UserRightRepository
     Private dt As DataTable
     Private i As Int32
     Private objSqlHelper As New SQLHelper(PelnoZo.AdminConnectionString)
-    Shared IDt As New DataTable
+    Private IDt As New DataTable
 #Region "Register Command  "
     Public Function InsertUpdate(ByVal ObjUserRight As UserRight) As Integer
         Dim StrSql As String = "sp_userrights_InsertUpdate_NEW"
@@ -126,13 +126,19 @@ Public Class UserRightRepository
 
         Dim params As New Dictionary(Of String, Object)
         Dim returnList As New List(Of String)
+        ' LoadMenuPermission gives each category a column from 2 on, in the order of GetCategoryList.
+        Dim ColumnNumber As Integer = 2
+        For Each catrow As DataRow In GetCategoryList(strModuleName).Rows
+            If catrow(0) = catId Then Exit For
+            ColumnNumber = ColumnNumber + 1
+        Next
         For Each row As DataRow In UpdatedDT.Rows
             params = New Dictionary(Of String, Object)
             Dim command As New SqlCommand
             Dim StrSql As String = "sp_Web_SetPermission_InsertUpdate"
             params.Add("@Cat_Id", catId)
             params.Add("@Menu_Name", row(0))
-            params.Add("@Permission", row(catId + 1))
+            params.Add("@Permission", row(ColumnNumber))
             params.Add("@Menu", row(1))
             params.Add("@ModuleName", strModuleName)
             objSqlHelper.ExecuteStoredProcedure(StrSql, params, Nothing)
@@ -263,8 +269,9 @@ Public Class UserRightRepository
         Dim params As New Dictionary(Of String, Object)
         params.Add("@RoleName", RoleName)
         dt = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing).Tables(0)
+        If dt.Rows.Count = 0 Then Return Nothing
         Dim roleId As Object = dt.Rows(0).Item("RoleId")
-        If (roleId Is Nothing) Then Return Nothing
+        If (roleId Is Nothing OrElse IsDBNull(roleId)) Then Return Nothing
         Return CType(roleId, Guid)
     End Function
     Public Function GetAllMenuListByRoleId(ByVal roleId As String, ByVal rightType As Integer, ByVal Menu_Type As Integer) As DataTable

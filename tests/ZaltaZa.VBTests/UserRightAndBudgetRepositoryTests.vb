@@ -26,17 +26,19 @@ Public Class UserRightAndBudgetRepositoryTests
         TestHost.Sql("DELETE FROM Module; DELETE FROM Menu; DELETE FROM UserCategory; DELETE FROM MenuPermission;" &
             "INSERT INTO Module (Module_Id, Module_Name, IsActive) VALUES (1, 'Stores', 1);" &
             "INSERT INTO Menu (Menu_Id, Module_Id, Menu_Name, Menu_Caption, Serial_No) VALUES (1, 1, 'Issue', 'Material issue', 1), (2, 1, 'Receipt', 'Material receipt', 2);" &
-            "INSERT INTO UserCategory VALUES (1, 'Clerk', 'Stores'), (2, 'Manager', 'Stores');" &
+            "INSERT INTO UserCategory VALUES (1, 'Clerk', 'Stores'), (2, 'Manager', 'Stores'), (5, 'Auditor', 'Stores');" &
             "INSERT INTO MenuPermission VALUES (2, 'Issue', 'Material issue', 'Stores', '1');")
         Dim repository As New UserRightRepository()
         Dim permissions As DataTable = repository.LoadMenuPermission("Stores")
-        Assert.Equal({"Menu_Name", "Menu", "Clerk", "Manager"}, permissions.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
+        Assert.Equal({"Menu_Name", "Menu", "Clerk", "Manager", "Auditor"}, permissions.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray())
         Assert.Equal("1", permissions.Rows(0)("Manager"))
         Assert.Equal(DBNull.Value, permissions.Rows(0)("Clerk"))
 
         permissions.Rows(1)("Clerk") = "1"
+        permissions.Rows(0)("Auditor") = "1"
         repository.InsertUpdateMenuPermissions(permissions, "Stores")
         Assert.Equal("Receipt", repository.LoadMenuRights(1, "Stores").AsEnumerable().Single(Function(r) r("Permission").ToString() = "1")("Menu_Name"))
+        Assert.Equal("Issue", repository.LoadMenuRights(5, "Stores").AsEnumerable().Single(Function(r) r("Permission").ToString() = "1")("Menu_Name"))
     End Sub
 
     <Fact>
