@@ -1,5 +1,3 @@
-Imports ZaltaZa.Infrastructure
-
 ''' <summary>
 ''' Each method builds a new parameter dictionary per call, keyed by stored procedure parameter
 ''' name with the "@" prefix, so the keys must match the procedure's parameter names.
@@ -17,7 +15,6 @@ Public Class ErrorLogRepository
         Dim strSPName As String = "SP_InsertUpdate_ErrorMessage"
 
         Dim attributes As New Dictionary(Of String, Object)()
-        Dim outputVeriables As New List(Of String)
 
         attributes.Add("@ErrorMessageID", objErrorDetails.ErrorMessageID)
         attributes.Add("@ErrorMessageDescription", objErrorDetails.ErrorMessageDescription)
@@ -41,7 +38,7 @@ Public Class ErrorLogRepository
         Dim strSPName As String = "SP_InsertUpdate_ErrorMessage"
 
         Dim attributes As New Dictionary(Of String, Object)()
-        Dim outputVeriables As New List(Of String)
+        Dim outputVariables As New List(Of String)
 
         attributes.Add("@ErrorMessageID", objErrorDetails.ErrorMessageID)
         attributes.Add("@ErrorMessageDescription", objErrorDetails.ErrorMessageDescription)
@@ -54,9 +51,9 @@ Public Class ErrorLogRepository
 
         ' Asks the helper to treat @ErrorMessageID as an output parameter; the result is then
         ' read back from the same dictionary entry.
-        outputVeriables.Add("@ErrorMessageID")
+        outputVariables.Add("@ErrorMessageID")
 
-        objSqlHelper.ExecuteStoredProcedure(strSPName, attributes, outputVeriables)
+        objSqlHelper.ExecuteStoredProcedure(strSPName, attributes, outputVariables)
         If attributes.ContainsKey("@ErrorMessageID") Then
             ' A DBNull value becomes an empty string here, which Convert.ToInt32 rejects with
             ' a FormatException.
@@ -73,7 +70,6 @@ Public Class ErrorLogRepository
         Dim strSPName As String = "SP_GetErrorLog"
 
         Dim attributes As New Dictionary(Of String, Object)()
-        Dim outputVeriables As New List(Of String)
 
         attributes.Add("@ModuleName", moduleName)
         attributes.Add("@ErrorMessageID", ErrorMessageID)

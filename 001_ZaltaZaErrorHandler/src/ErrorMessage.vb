@@ -27,10 +27,6 @@ Public Class ErrorMessage
 
 #End Region
 
-#Region " Constructor "
-
-#End Region
-
 #Region "Properties"
 
 
