@@ -1,31 +1,15 @@
 Imports System.Data.SqlClient
 Imports System.Data.SqlDbType
-Imports ZaltaZa.Infrastructure
 
 Public Class UserRightRepository
-    Private SQL As String
     Private ds As DataSet
-    Private RightSts As Integer
-    Private UserRightId As Integer
-    Private SetpermiId As Integer
-    Private IsAccess As Integer
-    Private cmd As SqlCommand
-    Dim myConnection As New SqlConnection
-    Dim Enconnection As New SqlConnection
-    Dim AdmnConnection As New SqlConnection
-    Dim Adp_permission As New SqlDataAdapter
-    Dim Adp_MenuList As New SqlDataAdapter
-    Dim Adp_ModuleList As New SqlDataAdapter
-    Dim Adp_ProjectList As New SqlDataAdapter
     Private dt As DataTable
-    Private i As Int32
     Private objSqlHelper As New SQLHelper(PelnoZo.AdminConnectionString)
     Private IDt As New DataTable
 #Region "Register Command  "
     Public Function InsertUpdate(ByVal ObjUserRight As UserRight) As Integer
         Dim StrSql As String = "sp_userrights_InsertUpdate_NEW"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@UserRight_Id", ObjUserRight.UserRightId)
         params.Add("@PCUser_ID", ObjUserRight.PCUserId)
         params.Add("@RightType", ObjUserRight.RightType)
@@ -84,11 +68,8 @@ Public Class UserRightRepository
 
     Function PopulateMenuName(ByVal strModuleName As String) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim StrSql As String = "sp_web_GetMenuList"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@ModuleName", strModuleName)
         ds = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing)
         dt = ds.Tables(0)
@@ -96,8 +77,6 @@ Public Class UserRightRepository
     End Function
 
     Function PopulatePermission(ByVal pdt As DataTable, ByVal catId As Integer, ByVal strModuleName As String, ByVal ColumnNumber As Integer) As DataTable
-        Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
         Dim i As Integer = 0
         For i = 0 To pdt.Rows.Count - 1
             Dim params As New Dictionary(Of String, Object)
@@ -125,7 +104,6 @@ Public Class UserRightRepository
     Public Sub SaveMenuRecord(ByVal catId As Integer, ByVal UpdatedDT As DataTable, ByVal strModuleName As String)
 
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         ' LoadMenuPermission gives each category a column from 2 on, in the order of GetCategoryList.
         Dim ColumnNumber As Integer = 2
         For Each catrow As DataRow In GetCategoryList(strModuleName).Rows
@@ -134,7 +112,6 @@ Public Class UserRightRepository
         Next
         For Each row As DataRow In UpdatedDT.Rows
             params = New Dictionary(Of String, Object)
-            Dim command As New SqlCommand
             Dim StrSql As String = "sp_Web_SetPermission_InsertUpdate"
             params.Add("@Cat_Id", catId)
             params.Add("@Menu_Name", row(0))
@@ -150,7 +127,7 @@ Public Class UserRightRepository
         Dim i As Integer = 2
         dt = GetCategoryList(strModuleName)
         For Each row As DataRow In dt.Rows
-            IDt.Columns.Add(row(1), Type.GetType("System.String"))
+            IDt.Columns.Add(row(1), GetType(String))
             IDt = PopulatePermission(IDt, row(0), strModuleName, i) 'insert user permissions in datatable IDt
             i = i + 1
         Next
@@ -159,12 +136,8 @@ Public Class UserRightRepository
     End Function
     Public Function LoadMenuRights(ByVal CatId As Integer, ByVal strModuleName As String) As DataTable
         Dim ds As DataSet
-        Dim dtRights As New DataTable
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim StrSql As String = "sp_web_GetMenuRightsFromCategory"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@ModuleName", strModuleName)
         params.Add("@CatId", CatId)
         ds = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing)
@@ -172,24 +145,16 @@ Public Class UserRightRepository
         Return dt
     End Function
     Public Function GetCategoryList(ByVal strModuleName As String) As DataTable
-        Dim adp As SqlDataAdapter
-        Dim command As New SqlCommand
         ds = New DataSet
-        adp = New SqlDataAdapter
         Dim StrSql As String = "sp_webGetUserCategoryList"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@ModuleName", strModuleName)
         ds = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing)
         dt = ds.Tables(0)
         Return dt
     End Function
     Public Function GetCategoryForUser(ByVal UserId As Integer) As Integer
-        Dim command As New SqlCommand
-        Dim adp As New SqlDataAdapter
         Dim StrSql As String = ""
-        Dim dtCategory As New DataTable
-        Dim ds As New DataSet
         dt = objSqlHelper.GetQueryResults(StrSql)
         Return dt.Rows(0)(0)
     End Function
@@ -248,12 +213,9 @@ Public Class UserRightRepository
 
     Public Function GetMenuListByRoleId(ByVal roleId As String, ByVal rightType As Integer, ByVal Menu_Type As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetMenuList_ByRoleId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@RoleId", roleId)
         params.Add("@Right_Type", rightType)
         params.Add("@Menu_Type", Menu_Type)
@@ -276,12 +238,9 @@ Public Class UserRightRepository
     End Function
     Public Function GetAllMenuListByRoleId(ByVal roleId As String, ByVal rightType As Integer, ByVal Menu_Type As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetMenuListAll_ByRoleId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@RoleId", roleId)
         params.Add("@Right_Type", rightType)
         params.Add("@Menu_Type", Menu_Type)
@@ -292,12 +251,9 @@ Public Class UserRightRepository
 
     Public Function GetModuleListByRoleId(ByVal roleId As String, ByVal right_Id As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetModuleList_ByRoleId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@RoleId", roleId)
         params.Add("@Right_Id", right_Id)
         ds = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing)
@@ -307,12 +263,9 @@ Public Class UserRightRepository
 
     Public Function GetProcessListByRoleId(ByVal roleId As String, ByVal Right_Type As Integer, ByVal Ref_Id As Integer, ByVal Right_Id As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetProcessList_ByRoleId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@RoleId", roleId)
         params.Add("@Right_Type", Right_Type)
         params.Add("@Ref_Id", Ref_Id)
@@ -325,12 +278,9 @@ Public Class UserRightRepository
 
     Public Function GetAllMenuListByUserId(ByVal UserId As String, ByVal rightType As Integer, ByVal Menu_Type As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetMenuListAll_ByUserId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@UserId", UserId)
         params.Add("@Right_Type", rightType)
         params.Add("@Menu_Type", Menu_Type)
@@ -341,12 +291,9 @@ Public Class UserRightRepository
 
     Public Function GetModuleListByUserId(ByVal UserId As String, ByVal right_Id As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetModuleList_ByUserId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@UserId", UserId)
         params.Add("@Right_Id", right_Id)
         ds = objSqlHelper.GetMultipleResultSets(StrSql, params, Nothing)
@@ -356,12 +303,9 @@ Public Class UserRightRepository
 
     Public Function GetProcessListByUserId(ByVal UserId As String, ByVal Right_Type As Integer, ByVal Ref_Id As Integer, ByVal Right_Id As Integer) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetProcessList_ByUserId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@UserId", UserId)
         params.Add("@Right_Type", Right_Type)
         params.Add("@Ref_Id", Ref_Id)
@@ -374,12 +318,9 @@ Public Class UserRightRepository
 
     Public Function GetPageSecurityByUserId(ByVal UserId As String, ByVal Right_Type As Integer, ByVal PageSecurityName As String) As DataTable
         Dim ds As New DataSet
-        Dim adp As New SqlDataAdapter
-        Dim command As New SqlCommand
         Dim objSqlHelper As New SQLHelper(PelnoZo.AdminToolConnectionString)
         Dim StrSql As String = "SP_Web_GetPageSecurity_ByUserId"
         Dim params As New Dictionary(Of String, Object)
-        Dim returnList As New List(Of String)
         params.Add("@UserId", UserId)
         params.Add("@Right_Type", Right_Type)
         params.Add("@PageSecurityName", PageSecurityName)
