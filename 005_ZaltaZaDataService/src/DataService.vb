@@ -1,4 +1,3 @@
-Imports ZaltaZa.Infrastructure
 Imports System.Collections.Generic
 Imports System.Data
 Imports System.Data.SqlClient
@@ -17,7 +16,6 @@ Public Class PurchaseDataRepository
     Public Function GetSupplierList(ByVal strSuppName As String) As DataSet
         Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
 
-        dcInputParams = New Dictionary(Of String, Object)()
         dcInputParams.Add("@SuppName", strSuppName)
         Return objSqlHelper.GetMultipleResultSets("SP_Web_GetSuppliers", dcInputParams, Nothing)
     End Function
@@ -28,14 +26,12 @@ Public Class PurchaseDataRepository
         Return objSqlHelper.GetMultipleResultSets("Sp_Web_GetVehicleList", dcInputParams, Nothing)
     End Function
     Public Function GetRateList(ByVal Library_Id As Integer, ByVal RMName As String) As Data.DataSet
-        Dim dSet As Data.DataSet
         Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
 
 
         dcInputParams.Add("@Library_Id", Library_Id)
         dcInputParams.Add("@RMName", RMName)
-        dSet = objSqlHelper.GetMultipleResultSets("Sp_Web_GetRateMasterHeader", dcInputParams, Nothing)
-        Return dSet
+        Return objSqlHelper.GetMultipleResultSets("Sp_Web_GetRateMasterHeader", dcInputParams, Nothing)
     End Function
     Public Function GetStoreList(ByVal Storename As String, ByVal ProjectID As Integer) As DataSet
         Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
@@ -99,7 +95,6 @@ Public Class BudgetDataRepository
         Try
             Dim intResult As Integer
             Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
-            dcInputParams = New Dictionary(Of String, Object)()
             dcInputParams.Add("@ProjNo", ProjNo)
             dcInputParams.Add("@Mode", Mode)
             ' @ErrMsg goes in as an empty string and nothing reads it back here, so a message the
@@ -129,7 +124,6 @@ Public Class BudgetDataRepository
         Try
             Dim intResult As Integer
             Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
-            dcInputParams = New Dictionary(Of String, Object)()
             dcInputParams.Add("@Mode", Mode)
             dcInputParams.Add("@No", No)
             dcInputParams.Add("@UserName", UserName)
@@ -143,10 +137,6 @@ Public Class BudgetDataRepository
         End Try
         Return strResult
     End Function
-
-End Class
-
-Public Class Class1
 
 End Class
 
@@ -164,12 +154,11 @@ Public Class ContractingDataRepository
 
     End Sub
 
-    Public Function GetContractorist(ByVal strContractorName As String) As DataSet
+    Public Function GetContractorList(ByVal strContractorName As String) As DataSet
 
 
         Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
 
-        dcInputParams = New Dictionary(Of String, Object)()
         dcInputParams.Add("@cont_Name", strContractorName)
         Return objSqlHelper.GetMultipleResultSets("SP_Web_GetContractorListFromName", dcInputParams, Nothing)
 
@@ -216,13 +205,12 @@ Public Class EngineeringDataRepository
         objSqlHelper = New SQLHelper(PelnoZo.EngineeringConnectionString)
 
     End Sub
-    Public Function GetProjectist(ByVal strPojName As String, ByVal RoleID As String) As DataSet
+    Public Function GetProjectList(ByVal strProjName As String, ByVal RoleID As String) As DataSet
 
 
         Dim dcInputParams As Dictionary(Of String, Object) = New Dictionary(Of String, Object)()
 
-        dcInputParams = New Dictionary(Of String, Object)()
-        dcInputParams.Add("@Project_Name", strPojName)
+        dcInputParams.Add("@Project_Name", strProjName)
         dcInputParams.Add("@UserName", RoleID)
         Return objSqlHelper.GetMultipleResultSets("SP_Web_GetProjectListFromName", dcInputParams, Nothing)
 
@@ -252,7 +240,6 @@ Public Class EngineeringDataRepository
 
 
         Dim dcInputParams As Dictionary(Of String, Object)
-        dcInputParams = New Dictionary(Of String, Object)()
         dcInputParams = New Dictionary(Of String, Object)()
         dcInputParams.Add("@LibNo", LibID)
         dcInputParams.Add("@CatNo", CatId)

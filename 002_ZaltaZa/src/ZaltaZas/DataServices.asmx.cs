@@ -27,7 +27,7 @@ namespace ZaltaZas
         public DataSet GetProjectist(string strProjectName, string RoleID)
         {
             EngineeringDataRepository _EngineeringDataRepository = new EngineeringDataRepository();
-            return _EngineeringDataRepository.GetProjectist(strProjectName, RoleID);
+            return _EngineeringDataRepository.GetProjectList(strProjectName, RoleID);
         }
 
         /// <summary>
@@ -134,7 +134,7 @@ namespace ZaltaZas
         public DataSet GetContractorList(string prefixText)
         {
             ContractingDataRepository _ContractingDataRepository = new ContractingDataRepository();
-            return _ContractingDataRepository.GetContractorist(prefixText);
+            return _ContractingDataRepository.GetContractorList(prefixText);
         }
 
         #endregion for Contracting module Auto suggestion
