@@ -58,7 +58,7 @@ namespace ZaltaZa
         public DataSet GetSalesDocumentDetails1(int intEntityType, int intEntityId, string strDocType, int GUID)
         {
             DocumentManagementRepository objDocument = new DocumentManagementRepository();
-            return objDocument.GetSalesDocumentDetails1(intEntityType, intEntityId, strDocType, GUID);
+            return objDocument.GetSalesDocumentDetails(intEntityType, intEntityId, strDocType, GUID);
         }
 
         [WebMethod]

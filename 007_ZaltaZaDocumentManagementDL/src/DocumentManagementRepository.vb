@@ -1,7 +1,6 @@
 Imports System
 Imports System.Data
 Imports System.Data.SqlClient
-Imports ZaltaZa.Infrastructure
 
 
 Public Class DocumentManagementRepository
@@ -48,9 +47,7 @@ Public Class DocumentManagementRepository
         paramValues.Add("@Doc_Id", intDocId)
         paramValues.Add("@GUID", GUID)
 
-        Dim returnValue As Integer = objSqlHelper.ExecuteStoredProcedure(strStoredProcedure, paramValues, Nothing)
-
-        Return returnValue
+        Return objSqlHelper.ExecuteStoredProcedure(strStoredProcedure, paramValues, Nothing)
     End Function
     Public Function GetDocumentDetails(ByVal strDocType As String, ByVal intDocRef As Integer, ByVal GUID As Integer) As DataSet
         Dim _storedprocedure As String = "SP_GetDocumentDetails"
@@ -103,7 +100,7 @@ Public Class DocumentManagementRepository
         Return Convert.ToInt32(paramValues("@Sr_No"))
 
     End Function
-    Public Function GetSalesDocumentDetails1(ByVal intEntityType As Integer, ByVal intEntityId As Integer, ByVal strDocType As String, ByVal GUID As Integer) As DataSet
+    Public Function GetSalesDocumentDetails(ByVal intEntityType As Integer, ByVal intEntityId As Integer, ByVal strDocType As String, ByVal GUID As Integer) As DataSet
         Dim _storedprocedure As String = "SP_Web_GetSalesDocumentDetails"
         Dim _parameters_values As New Dictionary(Of String, Object)
         _parameters_values.Add("@Entity_Type", intEntityType)
@@ -129,8 +126,6 @@ Public Class DocumentManagementRepository
     Public Function SavePurchaseDocumentInsertUpdate(ByVal DocParam As List(Of String), ByVal GUID As Integer) As Integer
         Dim strStoredProcedure As String = "SP_Documents_InsertUpdate"
 
-        Dim paramOutput As New List(Of String)
-
         Dim paramValues As New Dictionary(Of String, Object)
         paramValues.Add("@Doc_Id", DocParam(0))
         paramValues.Add("@DocType_Id", DocParam(1))
@@ -146,7 +141,6 @@ Public Class DocumentManagementRepository
     ''' </summary>
     Public Function UserLogsInsert(ByVal DocParam As List(Of String)) As Integer
         Dim strStoredProcedure As String = "SP_UserLogs_Insert"
-        Dim paramOutput As New List(Of String)
         Dim paramValues As New Dictionary(Of String, Object)
         ' DocParam needs four items. This procedure takes no @GUID.
         paramValues.Add("@User_Name", DocParam(0))
