@@ -1,4 +1,3 @@
-Imports ZaltaZa.Infrastructure
 Imports System.Data
 ''' <summary>
 ''' Every method runs a stored procedure through the single SQLHelper created in the constructor.
