@@ -17,12 +17,12 @@ namespace DataAccessLayer
         //variable declaration
         private SqlHelper objSqlHelperPurchase;
         private SqlHelper objSqlHelperContracting;
-        private SqlHelper objSqlHelperCEngineering;
+        private SqlHelper objSqlHelperEngineering;
         public BudgetServiceDL()
         {
             objSqlHelperPurchase = new SqlHelper(PelnoZo.PurchaseConnectionString);
             objSqlHelperContracting = new SqlHelper(PelnoZo.ContractingConnectionString);
-            objSqlHelperCEngineering = new SqlHelper(PelnoZo.EngineeringConnectionString);
+            objSqlHelperEngineering = new SqlHelper(PelnoZo.EngineeringConnectionString);
         }
 
         /// <summary>
@@ -42,7 +42,7 @@ namespace DataAccessLayer
                 Dictionary<string, object> parameters = new Dictionary<string, object>();
                 parameters.Add("@Project_Id", Project_Id);
 
-                dt = objSqlHelperCEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
+                dt = objSqlHelperEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
 
                 if (dt != null)
                 {
@@ -93,7 +93,7 @@ namespace DataAccessLayer
                 Dictionary<string, object> parameters = new Dictionary<string, object>();
                 parameters.Add("@Company_No", Company_No);
 
-                dt = objSqlHelperCEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
+                dt = objSqlHelperEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
 
                 if (dt != null)
                 {
@@ -138,7 +138,7 @@ namespace DataAccessLayer
             Dictionary<string, object> parameters = new Dictionary<string, object>();
             parameters.Add("@BudgetHeadIds", BudgetHeadIds);
 
-            dt = objSqlHelperCEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
+            dt = objSqlHelperEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
 
             return dt;
         }
@@ -150,7 +150,7 @@ namespace DataAccessLayer
             parameters.Add("@ProjNo", ProjNo);
             parameters.Add("@TaskNo", TaskNo);
 
-            dt = objSqlHelperCEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
+            dt = objSqlHelperEngineering.GetMultipleResultSets(sp, parameters).Tables[0];
 
             return dt;
         }
@@ -248,7 +248,7 @@ namespace DataAccessLayer
                 parameters.Add("@CompName", _BudgetConsumeRecovery.CompName);
                 parameters.Add("@WB_Id", _BudgetConsumeRecovery.WB_Id);
 
-                objSqlHelperCEngineering.ExecuteStoredProcedure(sp, ref parameters, null);
+                objSqlHelperEngineering.ExecuteStoredProcedure(sp, ref parameters, null);
                 objBaseRes.IsSuccess = true;
                 objBaseRes.ClientMessage = "";
             }

@@ -35,20 +35,20 @@ namespace DataAccessLayer
             parameters.Add("@PageIndex", objFilter.PageIndex);
             parameters.Add("@PageSize", objFilter.PageSize);
             lst = new List<List<object>>();
-            List<object> Object1 = new List<object>();
-            List<object> Object2 = new List<object>();
-            List<object> Object3 = new List<object>();
+            List<object> lstEnquiryBrowse = new List<object>();
+            List<object> lstEnquiryDetail = new List<object>();
+            List<object> lstEnquiryCount = new List<object>();
 
             // Each list is seeded with one instance whose type tells the helper how to map that
             // result set; order must match the result sets the procedure returns: headers,
             // details, then count.
-            Object1.Add(new CyreVan.EnquiryBrowse());
-            Object2.Add(new CyreVan.EnquiryBrowseDetail());
-            Object3.Add(new CyreVan.EnquiryBrowseCount());
+            lstEnquiryBrowse.Add(new CyreVan.EnquiryBrowse());
+            lstEnquiryDetail.Add(new CyreVan.EnquiryBrowseDetail());
+            lstEnquiryCount.Add(new CyreVan.EnquiryBrowseCount());
 
-            lst.Add(Object1);
-            lst.Add(Object2);
-            lst.Add(Object3);
+            lst.Add(lstEnquiryBrowse);
+            lst.Add(lstEnquiryDetail);
+            lst.Add(lstEnquiryCount);
 
             objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
 
@@ -60,22 +60,22 @@ namespace DataAccessLayer
             Dictionary<string, object> parameters = new Dictionary<string, object>();
             parameters.Add("@GUID", GUID);
             lst = new List<List<object>>();
-            List<object> Object1 = new List<object>();
-            List<object> Object2 = new List<object>();
-            List<object> Object3 = new List<object>();
-            List<object> Object4 = new List<object>();
+            List<object> lstBrand = new List<object>();
+            List<object> lstUnit = new List<object>();
+            List<object> lstTaxScheme = new List<object>();
+            List<object> lstCurrency = new List<object>();
 
             // Four result sets are expected in this order: brands, units, tax schemes, currencies.
-            Object1.Add(new CyreVan.BrandMaster());
-            Object2.Add(new CyreVan.UnitMaster());
-            Object3.Add(new CyreVan.TaxScheme());
-            Object4.Add(new CyreVan.CurrencyMaster());
+            lstBrand.Add(new CyreVan.BrandMaster());
+            lstUnit.Add(new CyreVan.UnitMaster());
+            lstTaxScheme.Add(new CyreVan.TaxScheme());
+            lstCurrency.Add(new CyreVan.CurrencyMaster());
             
 
-            lst.Add(Object1);
-            lst.Add(Object2);
-            lst.Add(Object3);
-            lst.Add(Object4);
+            lst.Add(lstBrand);
+            lst.Add(lstUnit);
+            lst.Add(lstTaxScheme);
+            lst.Add(lstCurrency);
            
             objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
             return lst;

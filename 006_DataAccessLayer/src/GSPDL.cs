@@ -49,19 +49,19 @@ namespace DataAccessLayer
             objParameter.Add("@Hostname", objFilter.Hostname);
 
             lst = new List<List<object>>();
-            List<object> lstAccomodationAll = new List<object>();
-            List<object> lstAccomodationUnitComplex = new List<object>();
-            List<object> lstAccomodationUnitTransactionComplex = new List<object>();
+            List<object> lstHeader = new List<object>();
+            List<object> lstParties = new List<object>();
+            List<object> lstItems = new List<object>();
             // Each inner list is seeded with one empty instance that tells GetMultipleDataList
             // which type to build for that result set; reordering these three lines mislabels the
             // data.
-            lstAccomodationAll.Add(new GSTDocumentHeader());
-            lstAccomodationUnitComplex.Add(new GSTDocumentParties());
-            lstAccomodationUnitTransactionComplex.Add(new GSTDocumentItems());
+            lstHeader.Add(new GSTDocumentHeader());
+            lstParties.Add(new GSTDocumentParties());
+            lstItems.Add(new GSTDocumentItems());
 
-            lst.Add(lstAccomodationAll);
-            lst.Add(lstAccomodationUnitComplex);
-            lst.Add(lstAccomodationUnitTransactionComplex);
+            lst.Add(lstHeader);
+            lst.Add(lstParties);
+            lst.Add(lstItems);
             string StoreProcedureName = "SP_Web_Get_GSTPayloadData";
             objSqlHelper.GetMultipleDataList(ref lst, StoreProcedureName, ref objParameter);
             return lst;
@@ -258,11 +258,11 @@ namespace DataAccessLayer
             return iResult;
         }
 
-            /// <summary>
-            /// GST_Trans_Ids carries many transaction ids in one parameter, so one call updates the
-            /// status of every listed transaction.
-            /// </summary>
-            public int GSTR_GSP_Status_Update(GSTR1 objFilter)
+        /// <summary>
+        /// GST_Trans_Ids carries many transaction ids in one parameter, so one call updates the
+        /// status of every listed transaction.
+        /// </summary>
+        public int GSTR_GSP_Status_Update(GSTR1 objFilter)
         {
             string StoreProcedureName = "SP_GSTR_GSP_Status_Update";
 
@@ -310,10 +310,7 @@ namespace DataAccessLayer
             objParameter.Add("@GST_Trans_Ids", GSTHeaderIDs);
             objParameter.Add("@Username", UserName);
             objParameter.Add("@Hostname", HostName);
-            DataTable dt = new DataTable();
-            DataSet ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            dt = ds.Tables[0];
-            return dt;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter).Tables[0];
         }
         public int UpdateQRCodeDetails(int GSTTransId, byte[] bitmapBytes, string UserName, string HostName)
         {
@@ -339,9 +336,7 @@ namespace DataAccessLayer
 
             Dictionary<string, object> objParameter = new Dictionary<string, object>();
             objParameter.Add("@Status_Type", objGSTR1.Status_Type);
-            DataSet ds = new DataSet();
-            ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            return ds;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
         }
 
 
@@ -381,9 +376,7 @@ namespace DataAccessLayer
             // A null SearchText becomes an empty string so the procedure never receives NULL for
             // the search filter.
             objParameter.Add("@SearchText", objGSTR1.SearchText == null ? "" : objGSTR1.SearchText);
-            DataSet ds = new DataSet();
-            ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            return ds;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
         }
 
         /// <summary>
@@ -422,9 +415,7 @@ namespace DataAccessLayer
             objParameter.Add("@SearchText", objGSTR1.SearchText == null ? "" : objGSTR1.SearchText);
             objParameter.Add("@Is_PartyRegistered", objGSTR1.Is_PartyRegistered);
             objParameter.Add("@Reco_Type", objGSTR1.Reco_Type);
-            DataSet ds = new DataSet();
-            ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            return ds;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
         }
 
         public List<List<object>> Get_GSTR1_JSON_Data(GSTR1 objGSTR1)
@@ -456,19 +447,18 @@ namespace DataAccessLayer
             objParameter.Add("@User_Name", objGSTR1.User_Name);
             objParameter.Add("@Typ_GSPGSTTransList", dt);
             lst = new List<List<object>>();
-            List<object> lstAccomodationAll = new List<object>();
-            List<object> lstAccomodationUnitComplex = new List<object>();
+            List<object> lstInvoices = new List<object>();
+            List<object> lstItems = new List<object>();
 
             // Seed objects fix the result-set order: outward invoices, then outward items.
-            lstAccomodationAll.Add(new GSTInvoiceOutwordData());
-            lstAccomodationUnitComplex.Add(new GstOutwardItem());
+            lstInvoices.Add(new GSTInvoiceOutwordData());
+            lstItems.Add(new GstOutwardItem());
 
-            lst.Add(lstAccomodationAll);
-            lst.Add(lstAccomodationUnitComplex);
+            lst.Add(lstInvoices);
+            lst.Add(lstItems);
 
 
-            string StoreProcedureName = "";
-            StoreProcedureName = "Accounts..SP_Get_GSTR1_JSON_Data";
+            string StoreProcedureName = "Accounts..SP_Get_GSTR1_JSON_Data";
 
             objSqlHelper.GetMultipleDataList(ref lst, StoreProcedureName, ref objParameter);
             return lst;
@@ -511,14 +501,14 @@ namespace DataAccessLayer
             objParameter.Add("@User_Name", objGSTR1.User_Name);
             objParameter.Add("@Typ_GSPGSTTransList", dt);
             lst = new List<List<object>>();
-            List<object> lstAccomodationAll = new List<object>();
-            List<object> lstAccomodationUnitComplex = new List<object>();
+            List<object> lstInvoices = new List<object>();
+            List<object> lstItems = new List<object>();
 
-            lstAccomodationAll.Add(new GSTInvoiceInwordData());
-            lstAccomodationUnitComplex.Add(new GstInwardItem());
+            lstInvoices.Add(new GSTInvoiceInwordData());
+            lstItems.Add(new GstInwardItem());
 
-            lst.Add(lstAccomodationAll);
-            lst.Add(lstAccomodationUnitComplex);
+            lst.Add(lstInvoices);
+            lst.Add(lstItems);
             objSqlHelper.GetMultipleDataList(ref lst, StoreProcedureName, ref objParameter);
             return lst;
         }
@@ -531,10 +521,7 @@ namespace DataAccessLayer
             string StoreProcedureName = "Accounts..SP_Web_GetGSTVoucherBrowserFilterMasters";
             Dictionary<string, object> objParameter = new Dictionary<string, object>();
             objParameter.Add("@CompanyNo", CompanyNo);
-            DataTable dt = new DataTable();
-            DataSet ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            dt = ds.Tables[3];
-            return dt;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter).Tables[3];
         }
 
         /// <summary>
@@ -549,10 +536,7 @@ namespace DataAccessLayer
             objParameter.Add("@Acc_year", Acc_year);
             objParameter.Add("@GUID", GUID);
             objParameter.Add("@GST_Error_Log_Type", GST_Error_Log_Type);
-            DataTable dt = new DataTable();
-            DataSet ds = objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter);
-            dt = ds.Tables[0];
-            return dt;
+            return objSqlHelper.GetMultipleResultSets(StoreProcedureName, objParameter).Tables[0];
         }
     }
 }

@@ -5,9 +5,8 @@ using System.Data.SqlClient;
 namespace DataAccessLayer
 {
     /// <summary>
-    /// Each GSPDL instance owns one SqlHelper on the account connection string; the lst field is
-    /// overwritten by every list-returning call, so one instance should not serve concurrent
-    /// requests.
+    /// Data-studio token transactions, read through one SqlHelper on the HighriseCustom connection
+    /// string.
     /// </summary>
     public class HighriseDataStudioDL
     {

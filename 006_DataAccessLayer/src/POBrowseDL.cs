@@ -32,19 +32,19 @@ namespace DataAccessLayer
             parameters.Add("@PageIndex", objFilter.PageIndex);
             parameters.Add("@PageSize", objFilter.PageSize);
             lst = new List<List<object>>();
-            List<object> Object1 = new List<object>();
-            List<object> Object2 = new List<object>();
-            List<object> Object3 = new List<object>();
+            List<object> lstPOBrowse = new List<object>();
+            List<object> lstPODetail = new List<object>();
+            List<object> lstPOCount = new List<object>();
 
             // Seed types set the mapping of the three result sets: orders, order details, then
             // total count for paging.
-            Object1.Add(new CyreVan.POBrowse.POBrowse());
-            Object2.Add(new CyreVan.POBrowse.POBrowseDetail());
-            Object3.Add(new CyreVan.POBrowse.POBrowseCount());
+            lstPOBrowse.Add(new CyreVan.POBrowse.POBrowse());
+            lstPODetail.Add(new CyreVan.POBrowse.POBrowseDetail());
+            lstPOCount.Add(new CyreVan.POBrowse.POBrowseCount());
 
-            lst.Add(Object1);
-            lst.Add(Object2);
-            lst.Add(Object3);
+            lst.Add(lstPOBrowse);
+            lst.Add(lstPODetail);
+            lst.Add(lstPOCount);
             objSqlHelper.GetMultipleDataList(ref lst, sp, ref parameters);
 
             return lst;

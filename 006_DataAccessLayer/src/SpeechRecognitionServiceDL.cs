@@ -75,7 +75,7 @@ namespace DataAccessLayer
             outPara.Add("@Speech_id");
             outsize.Add(2000);
 
-            res = objSqlHelper.ExecuteStoredProcedure("SP_WEB_AddEditSpeechCommand", ref dct, outPara, (List<int>)outsize);
+            res = objSqlHelper.ExecuteStoredProcedure("SP_WEB_AddEditSpeechCommand", ref dct, outPara, outsize);
             string strResult = "";
             if (res > 0)
             {
@@ -101,7 +101,7 @@ namespace DataAccessLayer
             dct.Add("@User_Name", objFilter.User_Name);
             dct.Add("@GUID", objFilter.GUID);
             outsize.Add(2000);
-            res = objSqlHelper.ExecuteStoredProcedure("SP_WEB_DeleteSpeechCommand", ref dct, outPara, (List<int>)outsize);
+            res = objSqlHelper.ExecuteStoredProcedure("SP_WEB_DeleteSpeechCommand", ref dct, outPara, outsize);
             string strResult = "";
             if (res >= 0)
             {
@@ -116,8 +116,6 @@ namespace DataAccessLayer
         public List<SpeechRecognitionCommand> FetchSpeechCommand(SpeechRecognitionFilter objFilter)
         {
             Dictionary<string, object> dct = new Dictionary<string, object>();
-            List<string> outPara = new List<string>();
-            List<int> outsize = new List<int>();
             dct.Add("@User_Name", objFilter.User_Name);
             dct.Add("@GUID", objFilter.GUID);
             dct.Add("@Command", objFilter.Command);

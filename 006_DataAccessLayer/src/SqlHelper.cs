@@ -243,7 +243,7 @@ namespace DataAccessLayer
         {
             SqlCommand cmd = null;
             SqlDataAdapter adapter = null;
-            DataSet dt = null;
+            DataSet ds = null;
             try
             {
                 #region "SQL Server Implementation"
@@ -267,17 +267,17 @@ namespace DataAccessLayer
                         }
                     }
                 }
-                dt = new DataSet();
+                ds = new DataSet();
                 adapter = new SqlDataAdapter(cmd);
-                adapter.Fill(dt);
+                adapter.Fill(ds);
                 if (outParams != null)
                 {
                     foreach (string pname in outParams)
                         @params[pname] = cmd.Parameters[pname].Value;
                 }
                 // Returns null when the procedure yields no tables, so callers must check for it.
-                if (dt != null && dt.Tables.Count > 0)
-                    return dt;
+                if (ds != null && ds.Tables.Count > 0)
+                    return ds;
                 else
                     return null;
                 #endregion
@@ -516,9 +516,8 @@ namespace DataAccessLayer
             DataTable tbPage = new DataTable();
             DataSet dsFetchedResult = new DataSet();
 
-            int PageIndex = intCurrentPageIndex;
             // ToArray runs the query once so Count and CopyToDataTable work on the same rows.
-            var pageRows = (from row in dt.AsEnumerable().Skip(PageIndex * intPageSize).Take(intPageSize).ToArray() select row);
+            var pageRows = (from row in dt.AsEnumerable().Skip(intCurrentPageIndex * intPageSize).Take(intPageSize).ToArray() select row);
 
             if (pageRows.Count() > 0)
             {
@@ -532,9 +531,7 @@ namespace DataAccessLayer
             {
                 // An out-of-range page or empty table returns a copy of the whole source table, so
                 // a table that already belongs to a DataSet can be added too.
-                DataTable dtblcout = new DataTable();
-                dtblcout = dt.Copy();
-                dsFetchedResult.Tables.Add(dtblcout);
+                dsFetchedResult.Tables.Add(dt.Copy());
 
                 tbPage.Columns.Add("RecordCount", typeof(int));
                 tbPage.Rows.Add(dt.Rows.Count);

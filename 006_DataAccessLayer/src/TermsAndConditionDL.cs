@@ -44,7 +44,7 @@ namespace DataAccessLayer
             return objSqlHelper.GetSingleDataList<RemarkMasterDetails>(StoreProcedureName, ref objParameter);
         }
 
-        public int SaveRemakerMaster(RemarkMasterFilter objFilter)
+        public int SaveRemarkMaster(RemarkMasterFilter objFilter)
         {
             string StoreProcedureName = "SP_Remark_Master_InsertUpdate";
 
@@ -66,7 +66,7 @@ namespace DataAccessLayer
             return objSqlHelper.ExecuteStoredProcedure(StoreProcedureName, ref objParameter);
         }
 
-        public int DeleteRemakerMaster(RemarkMasterFilter objFilter)
+        public int DeleteRemarkMaster(RemarkMasterFilter objFilter)
         {
             string StoreProcedureName = "Sp_Remark_Delete";
 
@@ -110,10 +110,10 @@ namespace DataAccessLayer
             string StoreProcedureName = "SP_Web_RemarkDetail_InsertUpdate";
 
             ListToDataTable objListToDataTable = new ListToDataTable();
-            DataTable dtAuthorityLetter = objListToDataTable.ToDataTable<RemarkDetailsData>(objFilter.lstData);
+            DataTable dtRemarkDetails = objListToDataTable.ToDataTable<RemarkDetailsData>(objFilter.lstData);
 
             Dictionary<string, object> objParameter = new Dictionary<string, object>();
-            objParameter.Add("@typRD", dtAuthorityLetter);
+            objParameter.Add("@typRD", dtRemarkDetails);
             objParameter.Add("@UserName", objFilter.UserName);
             objParameter.Add("@HostName", objFilter.HostName);
             return objSqlHelper.ExecuteStoredProcedure(StoreProcedureName, ref objParameter);
@@ -128,10 +128,10 @@ namespace DataAccessLayer
             string StoreProcedureName = "SP_Web_RemarkDetail_Delete";
 
             ListToDataTable objListToDataTable = new ListToDataTable();
-            DataTable dtAuthorityLetter = objListToDataTable.ToDataTable<RemarkDetailsData>(objFilter.lstData);
+            DataTable dtRemarkDetails = objListToDataTable.ToDataTable<RemarkDetailsData>(objFilter.lstData);
 
             Dictionary<string, object> objParameter = new Dictionary<string, object>();
-            objParameter.Add("@typRD", dtAuthorityLetter);
+            objParameter.Add("@typRD", dtRemarkDetails);
             objParameter.Add("@UserName", objFilter.UserName);
             objParameter.Add("@HostName", objFilter.HostName);
             return objSqlHelper.ExecuteStoredProcedure(StoreProcedureName, ref objParameter);

@@ -27,7 +27,7 @@ namespace DataAccessLayer
             // The theme detail rows become a DataTable passed as one table-valued parameter, so
             // its columns must match the table type the procedure expects.
             ListToDataTable objListTable = new ListToDataTable();
-            System.Data.DataTable DisplayThemeDetails = objListTable.ToDataTable< DisplayThemeDetails >(objFilter.lstDisplayThemeDetails);
+            System.Data.DataTable dtDisplayThemeDetails = objListTable.ToDataTable<DisplayThemeDetails>(objFilter.lstDisplayThemeDetails);
             int res = 0;
             Dictionary<string, object> dct = new Dictionary<string, object>();
             List<string> outPara = new List<string>();
@@ -38,7 +38,7 @@ namespace DataAccessLayer
             dct.Add("@Theme_Color", objFilter.Theme_Color);            
             dct.Add("@GUID", objFilter.GUID);
             dct.Add("@Created_By", objFilter.Created_By);           
-            dct.Add("@DisplayThemeDetail", DisplayThemeDetails);           
+            dct.Add("@DisplayThemeDetail", dtDisplayThemeDetails);           
             // DT_Id goes in and comes back, so an insert returns the new theme id.
             outPara.Add("@DT_Id");
             outsize.Add(2000);
@@ -53,7 +53,7 @@ namespace DataAccessLayer
         }
 
         /// <summary>
-        /// Savinf OF DISPLAY THEME USER
+        /// Saving of Display Theme User
         /// </summary>
         /// <param name="objFilter"></param>
         /// <returns></returns>
@@ -61,7 +61,6 @@ namespace DataAccessLayer
         {
             // Returns the saved DTU_Id as text, or an empty string when nothing changed.
             int res = 0;
-            System.Data.DataTable objdt = new System.Data.DataTable();
             Dictionary<string, object> dct = new Dictionary<string, object>();
             List<string> outPara = new List<string>() ;
             List<int> outsize = new List<int>() ;
@@ -92,11 +91,11 @@ namespace DataAccessLayer
             // and theme details from the second, in that order.
             lst = new List<List<object>>();
             List<object> lstObj = new List<object>();
-            List<object> lstObjMenu = new List<object>();
+            List<object> lstObjDetails = new List<object>();
             lstObj.Add(new DisplayThemeData());
-            lstObjMenu.Add(new DisplayThemeDetails());
+            lstObjDetails.Add(new DisplayThemeDetails());
             lst.Add(lstObj);
-            lst.Add(lstObjMenu);
+            lst.Add(lstObjDetails);
             Dictionary<string, object> dct = new Dictionary<string, object>();
             dct.Add("@DT_ID", objFilter.DT_Id);
             dct.Add("@GUID", objFilter.GUID);

@@ -75,11 +75,11 @@ namespace ZaltaZa.Tests
         {
             TestHost.Sql("DELETE FROM Remark_Master; DELETE FROM Remark_Detail; DELETE FROM Tags; INSERT INTO Tags VALUES (1, 'Site', '#Site');");
             var terms = new TermsAndConditionDL();
-            Assert.Equal(1, terms.SaveRemakerMaster(new RemarkMasterFilter { Header_Name = "Payment", RemarkType = 1, Status = 1, GUID = 1 }));
+            Assert.Equal(1, terms.SaveRemarkMaster(new RemarkMasterFilter { Header_Name = "Payment", RemarkType = 1, Status = 1, GUID = 1 }));
             string parent = TestHost.Sql("SELECT Header_ID FROM Remark_Master WHERE Header_Name = 'Payment'");
             foreach (string name in new[] { "Advance", "Retention" })
-                terms.SaveRemakerMaster(new RemarkMasterFilter { Header_Name = name, MasterID = int.Parse(parent), RemarkType = 1, Status = 1, GUID = 1 });
-            Assert.Throws<SqlException>(() => terms.SaveRemakerMaster(new RemarkMasterFilter { Header_Name = "Advance", MasterID = int.Parse(parent), RemarkType = 1, Status = 1, GUID = 1 }));
+                terms.SaveRemarkMaster(new RemarkMasterFilter { Header_Name = name, MasterID = int.Parse(parent), RemarkType = 1, Status = 1, GUID = 1 });
+            Assert.Throws<SqlException>(() => terms.SaveRemarkMaster(new RemarkMasterFilter { Header_Name = "Advance", MasterID = int.Parse(parent), RemarkType = 1, Status = 1, GUID = 1 }));
             int advance = int.Parse(TestHost.Sql("SELECT Header_ID FROM Remark_Master WHERE Header_Name = 'Advance'"));
             int retention = int.Parse(TestHost.Sql("SELECT Header_ID FROM Remark_Master WHERE Header_Name = 'Retention'"));
 
@@ -94,9 +94,9 @@ namespace ZaltaZa.Tests
             Assert.Empty(terms.GetRemarkMasterDetails(1, 70, 1, retention.ToString()));
             Assert.Equal(1, terms.GetRemarkMasterCategoryList(1, 1, 70).Single(r => r.Header_ID == advance).Used);
 
-            Assert.Throws<SqlException>(() => terms.DeleteRemakerMaster(new RemarkMasterFilter { Header_ID = advance }));
+            Assert.Throws<SqlException>(() => terms.DeleteRemarkMaster(new RemarkMasterFilter { Header_ID = advance }));
             Assert.Equal(1, terms.RemarkDetailDelete(new RemarkDetails { lstData = new List<RemarkDetailsData> { new RemarkDetailsData { Detail_ID = detail.Detail_ID } } }));
-            Assert.Equal(1, terms.DeleteRemakerMaster(new RemarkMasterFilter { Header_ID = advance }));
+            Assert.Equal(1, terms.DeleteRemarkMaster(new RemarkMasterFilter { Header_ID = advance }));
             Assert.Equal("#Site", terms.GetTagList(1).Single().Tag_Value);
         }
 
