@@ -52,7 +52,7 @@ namespace ZaltaZa
             BudgetServiceDL BudgetService = new BudgetServiceDL();
             try
             {
-                DataTable dt = BudgetService.GetBudgetBalance(BudgetHeadId.ToString());
+                DataTable dt = BudgetService.GetBudgetBalance(BudgetHeadId);
 
                 for (int i = 0; i < dt.Rows.Count; i++)
                 {

@@ -40,7 +40,7 @@ namespace ZaltaZa
         }
         public FileExistResponse FileExist(string FileName, int EntityTypeId, int GUID)
         {
-            FileExistResponse objFileExit = new FileExistResponse();
+            FileExistResponse objFileExist = new FileExistResponse();
 
             try
             {
@@ -57,22 +57,22 @@ namespace ZaltaZa
 
                 if (File.Exists(path))
                 {
-                    objFileExit.IsFileExist = true;
+                    objFileExist.IsFileExist = true;
                 }
                 else
                 {
-                    objFileExit.IsFileExist = false;
+                    objFileExist.IsFileExist = false;
                 }
 
-                objFileExit.IsSuccess = true;
-                objFileExit.ClientMessage = "Success";
+                objFileExist.IsSuccess = true;
+                objFileExist.ClientMessage = "Success";
             }
             catch (Exception ex)
             {
-                objFileExit.IsSuccess = false;
-                objFileExit.ClientMessage = ex.Message;
+                objFileExist.IsSuccess = false;
+                objFileExist.ClientMessage = ex.Message;
             }
-            return objFileExit; ;
+            return objFileExist;
         }
         public PreviewResponse GetFilePreview(string FileName, int EntityTypeId, int GUID)
         {
@@ -181,8 +181,6 @@ namespace ZaltaZa
 
             try
             {
-                DataSet dsDocs = new DataSet();
-
                 string DocPath;
 
                 int intResult = 0;

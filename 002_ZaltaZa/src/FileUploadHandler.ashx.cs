@@ -31,12 +31,10 @@ namespace ZaltaZa
                         string compname = context.Request.Form["compname"].ToString();
 
                         int intGUID = Convert.ToInt32(context.Request.Form["GUID"]);
-                        DocumentManagementRepository objDocument = new DocumentManagementRepository();
+                        DocumentManagementRepository objDocRepo = new DocumentManagementRepository();
 
-                        List<Document> lstDocument = objDocument.GetDocumentPath(Entity_Type, intGUID);
+                        List<Document> lstDocument = objDocRepo.GetDocumentPath(Entity_Type, intGUID);
                         string defaultpath = lstDocument[0].Default_Location.Trim() + "/";
-
-                        string fullPathWithName = defaultpath + file.FileName;
 
                         string Uploaded_File_Name = Entity_Id + "_" + Entity_Type.ToString().Trim() + "_" + file.FileName;
 
@@ -55,21 +53,21 @@ namespace ZaltaZa
                         file.SaveAs(defaultpath + Uploaded_File_Name);
 
 
-                        Document objDocuments = new Document();
+                        Document objDocument = new Document();
 
-                        objDocuments.Sr_No = 0;
-                        objDocuments.Entity_Type = Entity_Type;
-                        objDocuments.Entity_Id = Entity_Id;
-                        objDocuments.Remark = context.Request.Form["strRemark"];
-                        objDocuments.Original_File_Name = file.FileName;
-                        objDocuments.Uploaded_File_Name = Uploaded_File_Name;
-                        objDocuments.Upload_Date = DateTime.Now;
-                        objDocuments.Uploaded_By = username; ;
-                        objDocuments.Document_Type = "";
-                        objDocuments.Comp_Name = compname;
-                        objDocuments.GUID = intGUID;
+                        objDocument.Sr_No = 0;
+                        objDocument.Entity_Type = Entity_Type;
+                        objDocument.Entity_Id = Entity_Id;
+                        objDocument.Remark = context.Request.Form["strRemark"];
+                        objDocument.Original_File_Name = file.FileName;
+                        objDocument.Uploaded_File_Name = Uploaded_File_Name;
+                        objDocument.Upload_Date = DateTime.Now;
+                        objDocument.Uploaded_By = username;
+                        objDocument.Document_Type = "";
+                        objDocument.Comp_Name = compname;
+                        objDocument.GUID = intGUID;
 
-                        objDocument.SaveDocument(objDocuments);
+                        objDocRepo.SaveDocument(objDocument);
                     }
 
                     context.Response.ContentType = "text/plain";

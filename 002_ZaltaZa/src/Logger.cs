@@ -7,10 +7,6 @@ using System.Web.Security;
 using System.Web.UI;
 namespace ZaltaZa
 {
-    using System;
-    using System.Web;
-
-
     /// <summary>
     /// Single shared instance; the private constructor forces callers through GetInstance.
     /// </summary>

@@ -16,9 +16,9 @@ namespace ZaltaZa
         /// inner list leaves its property unset.
         /// </summary>
         public static T ConvertToType<T>(List<List<object>> lstObj){
-            T objTargetType = Activator.CreateInstance<T>();
+            T objTarget = Activator.CreateInstance<T>();
             int objindex = 0;
-            foreach (PropertyInfo item in objTargetType.GetType().GetProperties())
+            foreach (PropertyInfo item in objTarget.GetType().GetProperties())
             {
                 if(lstObj[objindex].Count > 0)
                 {
@@ -28,15 +28,15 @@ namespace ZaltaZa
 
                     Type objToAssign = typeof(List<>).MakeGenericType(new Type[] { objtype });
                     var obj = (IList)Activator.CreateInstance(objToAssign);
-                    foreach (var objToRemove in lstObj[objindex])
+                    foreach (var objItem in lstObj[objindex])
                     {
-                        obj.Add(objToRemove);
+                        obj.Add(objItem);
                     }
-                    item.SetValue(objTargetType, obj, null);
+                    item.SetValue(objTarget, obj, null);
                 }
                 objindex ++;
             }
-            return objTargetType;
+            return objTarget;
         }
     }
 }

@@ -106,15 +106,15 @@ namespace ZaltaZa
                 using (MemoryStream ms = new MemoryStream(System.Text.Encoding.Unicode.GetBytes(objData)))
                 {
                     DataContractJsonSerializer request = new DataContractJsonSerializer(typeof(CyreVan.SpeechRecognition));
-                    CyreVan.SpeechRecognition objFilter = (CyreVan.SpeechRecognition)request.ReadObject(ms);
+                    CyreVan.SpeechRecognition objSpeech = (CyreVan.SpeechRecognition)request.ReadObject(ms);
                     SpeechRecognitionServiceDL objDL = new SpeechRecognitionServiceDL();
 
-                    returnResult = objDL.AddEditSpeechCommand(objFilter);
+                    returnResult = objDL.AddEditSpeechCommand(objSpeech);
                     // The data layer must return an integer string. For example, "5" means Success
                     // and "0" or "-1" means Fail. Non-numeric text throws FormatException.
-                    objresponse.IsSuccess = Convert.ToInt32(returnResult) > 0 ? true : false;
+                    objresponse.IsSuccess = Convert.ToInt32(returnResult) > 0;
                     objresponse.ClientMessage = Convert.ToInt32(returnResult) > 0 ? "Success" : "Fail";
-                    objresponse.Data = Convert.ToString(returnResult);
+                    objresponse.Data = returnResult;
                 }
             }
             catch (Exception ex)
@@ -140,9 +140,9 @@ namespace ZaltaZa
                     returnResult = objDL.DeleteSpeechCommand(objFilter);
                     // Unlike add/edit, zero counts as success here, for example "0" gives
                     // IsSuccess true. Only negative results fail.
-                    objresponse.IsSuccess = Convert.ToInt32(returnResult) < 0 ? false : true;
+                    objresponse.IsSuccess = Convert.ToInt32(returnResult) >= 0;
                     objresponse.ClientMessage = Convert.ToInt32(returnResult) >= 0 ? "Success" : "Fail";
-                    objresponse.Data = Convert.ToString(returnResult);
+                    objresponse.Data = returnResult;
                 }
             }
             catch (Exception ex)

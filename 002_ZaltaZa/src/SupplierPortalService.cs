@@ -215,11 +215,10 @@ namespace ZaltaZa
                 message.BodyEncoding = System.Text.Encoding.UTF8;
                 message.IsBodyHtml = true;
                 SmtpClient client = new SmtpClient(EmailConstants.Server_Name, EmailConstants.Server_Port);
-                System.Net.NetworkCredential basicCredential1 = new
-                System.Net.NetworkCredential(EmailConstants.Email_Id, EmailConstants.Password);
+                NetworkCredential basicCredential = new NetworkCredential(EmailConstants.Email_Id, EmailConstants.Password);
                 client.EnableSsl = false;
                 client.UseDefaultCredentials = false;
-                client.Credentials = basicCredential1;
+                client.Credentials = basicCredential;
                 try
                 {
                     client.Send(message);
@@ -238,7 +237,7 @@ namespace ZaltaZa
             catch (Exception ex)
             {
                 objBaseResponse.IsSuccess = false;
-                objBaseResponse.ClientMessage = ex.Message.ToString();
+                objBaseResponse.ClientMessage = ex.Message;
             }
             return (objBaseResponse);
         }
@@ -265,8 +264,7 @@ namespace ZaltaZa
                 }
                 else
                 {
-                    string strStatus = strReturn;
-                    string[] spltAr = strStatus.Split(';');
+                    string[] spltAr = strReturn.Split(';');
                     logger.Log("Return Data:" + strReturn);
                     if (Convert.ToInt32(spltAr[0]) == 1)
                     {
@@ -283,7 +281,7 @@ namespace ZaltaZa
             {
                 objResponse.IsSuccess = false;
                 objResponse.ClientMessage = ex.Message;
-                logger.Log(ex.Message.ToString());
+                logger.Log(ex.Message);
             }
             return (objResponse);
         }

@@ -30,9 +30,9 @@ namespace ZaltaZa
                     DisplayTheme oDisplayThemeData = (DisplayTheme)serializer.ReadObject(ms);
                     ThemeServiceDL oThemeServiceDL = new ThemeServiceDL();
                     strResult = oThemeServiceDL.SaveDisplayTheme(oDisplayThemeData);
-                    oResponse.IsSuccess = (Convert.ToInt32(strResult) > 0) ? true : false;
+                    oResponse.IsSuccess = Convert.ToInt32(strResult) > 0;
                     oResponse.ClientMessage = Convert.ToInt32(strResult) > 0 ? "Success" : "Fail";
-                    oResponse.Data = Convert.ToString(strResult);
+                    oResponse.Data = strResult;
                 }
             }
             catch (Exception ex)
@@ -54,10 +54,9 @@ namespace ZaltaZa
                     DisplayThemeUser oDisplayThemeUserData = (DisplayThemeUser)serializer.ReadObject(ms);
                     ThemeServiceDL oThemeServiceDL = new ThemeServiceDL();
                     strResult = oThemeServiceDL.SaveDisplayThemeUser(oDisplayThemeUserData);
-                    string[] split = strResult.Split('#');
-                    oResponse.IsSuccess = (Convert.ToInt32(strResult) > 0) ? true : false;
+                    oResponse.IsSuccess = Convert.ToInt32(strResult) > 0;
                     oResponse.ClientMessage = Convert.ToInt32(strResult) > 0 ? "Success" : "Fail";
-                    oResponse.Data = Convert.ToString(strResult);
+                    oResponse.Data = strResult;
                 }
             }
             catch (Exception ex)
@@ -127,9 +126,9 @@ namespace ZaltaZa
                     DisplayTheme oDisplayThemeData = (DisplayTheme)serializer.ReadObject(ms);
                     ThemeServiceDL oThemeServiceDL = new ThemeServiceDL();
                     strResult = oThemeServiceDL.DeleteDisplayTheme(oDisplayThemeData);
-                    oResponse.IsSuccess = (Convert.ToInt32(strResult) > 0) ? true : false;
+                    oResponse.IsSuccess = Convert.ToInt32(strResult) > 0;
                     oResponse.ClientMessage = Convert.ToInt32(strResult) > 0 ? "Success" : "Fail";
-                    oResponse.Data = Convert.ToString(strResult);
+                    oResponse.Data = strResult;
                 }
             }
             catch (Exception ex)

@@ -76,7 +76,7 @@ namespace ZaltaZa
         public BaseResponse SavePatchApplication(string objData)
         {
             BaseResponse objResponse = new BaseResponse();
-            int iPatchApplcationId = 0;
+            int iPatchApplicationId = 0;
             try
             {
                 using (var ms = new MemoryStream(Encoding.Unicode.GetBytes(objData)))
@@ -84,9 +84,9 @@ namespace ZaltaZa
                     var serializer = new DataContractJsonSerializer(typeof(PatchApplicationFilter));
                     PatchApplicationFilter objPatchApplicationFilter = (PatchApplicationFilter)serializer.ReadObject(ms);
                     UpdatePatchDL updatePatchDL = new UpdatePatchDL();
-                    iPatchApplcationId = updatePatchDL.SavePatchApplication(objPatchApplicationFilter);
-                    objResponse.IsSuccess = iPatchApplcationId > 0 ? true : false;
-                    objResponse.ClientMessage = iPatchApplcationId > 0 ? "Success" : "Fail";
+                    iPatchApplicationId = updatePatchDL.SavePatchApplication(objPatchApplicationFilter);
+                    objResponse.IsSuccess = iPatchApplicationId > 0;
+                    objResponse.ClientMessage = iPatchApplicationId > 0 ? "Success" : "Fail";
                 }
             }
             catch (Exception ex)

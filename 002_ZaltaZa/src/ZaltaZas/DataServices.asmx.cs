@@ -97,7 +97,6 @@ namespace ZaltaZas
             EngineeringDataRepository _EngineeringDataRepository =
                 new EngineeringDataRepository();
             List<string> lstKeys = new List<string>();
-            DataSet DS = new DataSet();
             foreach (string item in contextKey.Split('|'))
             {
                 lstKeys.Add(item);
@@ -188,15 +187,15 @@ namespace ZaltaZas
         [WebMethod]
         public DataSet GetWorkOrderList(string prefixText, int intContractorId, int intProjId)
         {
-            ContractingDataRepository _ReceivingDataRepository = new ContractingDataRepository();
-            return _ReceivingDataRepository.GetWorkOrderList(prefixText, intContractorId, intProjId);
+            ContractingDataRepository _ContractingDataRepository = new ContractingDataRepository();
+            return _ContractingDataRepository.GetWorkOrderList(prefixText, intContractorId, intProjId);
         }
 
         [WebMethod]
         public DataSet GetWorkOrderListFromWODetail(string prefixText, int intContractorId, int intLabourNo, int intProjId)
         {
-            ContractingDataRepository _ReceivingDataRepository = new ContractingDataRepository();
-            return _ReceivingDataRepository.GetWorkOrderListFromWODetail(prefixText, intContractorId, intLabourNo, intProjId);
+            ContractingDataRepository _ContractingDataRepository = new ContractingDataRepository();
+            return _ContractingDataRepository.GetWorkOrderListFromWODetail(prefixText, intContractorId, intLabourNo, intProjId);
         }
 
         #endregion
