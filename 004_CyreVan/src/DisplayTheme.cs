@@ -4,7 +4,7 @@ using System.Runtime.Serialization;
 namespace CyreVan
 {
     /// <summary>
-    /// Entiity for Master Display Theme 
+    /// Entity for Master Display Theme
     /// </summary>
     [DataContract]
     public class DisplayTheme

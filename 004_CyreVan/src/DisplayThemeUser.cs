@@ -3,7 +3,7 @@ using System.Runtime.Serialization;
 namespace CyreVan
 {
     /// <summary>
-    /// Entity for Master Display Theme 
+    /// Entity for the display theme chosen by a user
     /// </summary>    
     [DataContract]
     public class DisplayThemeUser
