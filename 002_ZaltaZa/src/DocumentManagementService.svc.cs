@@ -15,8 +15,7 @@ namespace ZaltaZa
     {
         public string getVersion()
         {
-            string returnValue = string.Format("Highrise Serivces Version : {0}", "22.00.05");
-            return returnValue;
+            return string.Format("Highrise Serivces Version : {0}", "22.00.05");
         }
 
         public DocumentResponse getDocuments(int EntityTypeId, int EntityId, int GUID)

@@ -292,9 +292,8 @@ namespace ZaltaZa
             Uri url = new Uri(strURL);
 
             HttpWebRequest myHttpWebReq = null;
-            string strData1 = url.AbsoluteUri;
             string strData = "";
-            myHttpWebReq = (HttpWebRequest)System.Net.WebRequest.Create(strData1);
+            myHttpWebReq = (HttpWebRequest)System.Net.WebRequest.Create(url.AbsoluteUri);
 
             myHttpWebReq.Method = "POST";
             myHttpWebReq.ContentType = "application/x-www-form-urlencoded";
